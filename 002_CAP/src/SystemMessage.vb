@@ -1,0 +1,10 @@
+Imports CAP.Model.Domain
+
+
+''' <summary>
+''' Declares no members; only the type name exists.
+''' </summary>
+Public Class SystemMessage
+
+
+End Class
