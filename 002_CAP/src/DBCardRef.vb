@@ -65,7 +65,7 @@ Public Class DBCardRef
            Dim bQueryGenerated As Boolean = False
            Dim sqlText As String = ""
            Dim sqlCmd As System.Data.OleDb.OleDbCommand
-           Dim sqlConn As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.getConnection
+           Dim sqlConn As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.DBConnection
 
            If InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordNotInDatabase Then
                lstDBCondition.Clear()

@@ -59,7 +59,7 @@ Public Class DBCashDrop
         Dim sCommand As String = ""
 
         Dim ocmdRequest As OleDbCommand
-        Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().Connection
+        Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().DBConnection
 
         If InDatabaseStatus = DBCashDrop.RecordInDatabaseStatus.RecordNotInDatabase Then
             oLstDBc.Clear()

@@ -63,7 +63,7 @@ Public Class DBCustomerAdditionalInfo
             Dim sCommand As String = ""
 
             Dim ocmdRequest As OleDbCommand
-            Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().Connection
+            Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().DBConnection
 
             If DBChk.InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
                 lstDBCondition.Clear()

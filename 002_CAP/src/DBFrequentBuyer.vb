@@ -70,7 +70,7 @@ Public Class DBFrequentBuyer
         Dim sCommand As String = ""
 
         Dim ocmdRequest As OleDbCommand
-        Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().Connection
+        Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().DBConnection
 
         If DBChk.Arcode = "Empty" Then
             oLstDBc.Clear()

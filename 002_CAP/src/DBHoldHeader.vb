@@ -104,11 +104,11 @@ Public Class DBHoldHeader
     Public Sub Delete()
         Dim SQL As String = ""
         SQL = "Delete From HoldHeader Where Reference = ?"
-        Dim cmd As New System.Data.OleDb.OleDbCommand(SQL, Data.DBMgr.getDBConnection.getDBConnection)
+        Dim cmd As New System.Data.OleDb.OleDbCommand(SQL, Data.DBMgr.getDBConnection.DBConnection)
         cmd.Parameters.AddWithValue("@Reference", Reference)
         cmd.ExecuteNonQuery()
         SQL = "Delete From HoldLine Where Reference = ?"
-        cmd = New System.Data.OleDb.OleDbCommand(SQL, Data.DBMgr.getDBConnection.getDBConnection)
+        cmd = New System.Data.OleDb.OleDbCommand(SQL, Data.DBMgr.getDBConnection.DBConnection)
         cmd.Parameters.AddWithValue("@Reference", Reference)
         cmd.ExecuteNonQuery()
 
@@ -120,7 +120,7 @@ Public Class DBHoldHeader
         Dim pDBCondition As New DBCondition("HoldUID", "=", HoldUID, "Where")
         lstDBCondition.Add(pDBCondition)
         Dim pDBTable As DBHoldHeader = Load(lstDBCondition)
-        Dim pDBConnection As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.getDBConnection
+        Dim pDBConnection As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.DBConnection
         Dim pAdapter As System.Data.OleDb.OleDbCommand
         Dim pResult As Boolean = False
         Dim SQL As String = ""

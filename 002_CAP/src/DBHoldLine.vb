@@ -79,7 +79,7 @@ Public Class DBHoldLine
         Dim IsOK As Boolean = False
         Dim lQuery As String = ""
 
-        Dim lOleConn As OleDb.OleDbConnection = DBMgr.getDBConnection.Connection
+        Dim lOleConn As OleDb.OleDbConnection = DBMgr.getDBConnection.DBConnection
         If lDBTemp.Reference = "-1" Or Trim(lDBTemp.Reference) = "" Then
             If HoldUID = -1 Or HoldUID = 0 Then
                 Dim lGetQuery As String = "SELECT Max(HoldUID) as LastHoldUID FROM HoldLine"

@@ -111,7 +111,7 @@ Public Class DBInventory : Inherits DBTable
         Dim query As String = ""
         Dim success As Boolean = False
         Dim com As OleDb.OleDbCommand
-        Dim oleDbConnection As OleDbConnection = getDBConnection.getConnection
+        Dim oleDbConnection As OleDbConnection = getDBConnection.DBConnection
 
         If profileInv.InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
             query = "SELECT Max(RecordNum) as LastInvUID, Max(SL) as LastSL, Max(ItemID) as LastItemID FROM Invt" & Configuration.Common.Instance().StoreNumber

@@ -61,7 +61,7 @@ Public Class DBMixGroups
         Dim ret As Boolean = False
         Dim strQuery As String = ""
         Dim dbCmd As OleDb.OleDbCommand
-        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.toOleDbConnection
+        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.DBConnection
         Dim ldbCon As DBCondition
         If dbRetClass.Label = "Empty" Or dbRetClass.MixGroupUID = 0 Then
             lDBConditionList.Clear()

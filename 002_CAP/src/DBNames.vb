@@ -192,7 +192,7 @@ Public Class DBNames
 
             Dim UniqueArcode As Boolean = False
 
-            con = DBMgr.getDBConnection.getDBLink
+            con = DBMgr.getDBConnection.DBConnection
 
             If oDBNames.InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
                 lstDBCondition.Clear()

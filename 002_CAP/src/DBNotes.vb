@@ -46,7 +46,7 @@ Public Class DBNotes
 
         Dim ret As Boolean = False
         Dim lquery As String = ""
-        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.toOleDbConnection
+        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.DBConnection
 
         If (Text.Length > 500) Then
             Dim LNote2 As New DBNotes
@@ -105,7 +105,7 @@ Public Class DBNotes
 
         Dim ret As Boolean = False
         Dim lquery As String = ""
-        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.toOleDbConnection
+        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.DBConnection
 
         ret = lstNote.bGetQuery(DBName, LDBConditionList, lquery, "Delete")
         If (ret) Then
@@ -141,7 +141,7 @@ Public Class DBNotes
         Dim lstNote As DBNotes = DBNotes.Load(LDBConditionList)
         Dim ret As Boolean = False
         Dim lquery As String = ""
-        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.toOleDbConnection
+        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.DBConnection
 
         If (lstNote.RefCode = "Empty") Then
             LDBConditionList.Clear()
@@ -188,7 +188,7 @@ Public Class DBNotes
         Dim dbCmd As OleDb.OleDbCommand
 
         Dim lquery As String = ""
-        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.toOleDbConnection
+        Dim lDBConnection As OleDb.OleDbConnection = DBMgr.getDBConnection.DBConnection
         lret = DBRetClass.bGetQuery(DBName, lstDBCondition, lquery, "Select")
         If lret Then
             dbCmd = New OleDb.OleDbCommand(lquery, lDBConnection)

@@ -92,7 +92,7 @@ Public Class DBPromoPrices
 
         Dim bQueried As Boolean = False
         Dim sQuery As String = ""
-        Dim DBMainConnector As OleDbConnection = DBMgr.getDBConnection.getConnector
+        Dim DBMainConnector As OleDbConnection = DBMgr.getDBConnection.DBConnection
         If DBLoad.Dept = "Empty" Then  'Record dosn't exists
             lDBConditionList.Clear()
             bQueried = DBLoad.bGetQuery(DBName, lDBConditionList, sQuery, "Insert")

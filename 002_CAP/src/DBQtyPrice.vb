@@ -31,7 +31,7 @@ Public Class DBQtyPrice
         Dim DBLoad As DBQtyPrice = Load(DBconditionList)
         Dim bQueried As Boolean = False
         Dim sQuery As String = ""
-        Dim DBMainConnector As OleDbConnection = DBMgr.getDBConnection.getConnector
+        Dim DBMainConnector As OleDbConnection = DBMgr.getDBConnection.DBConnection
         DBconditionList.Clear()
         bQueried = DBLoad.bGetQuery(DBName, DBconditionList, sQuery, "Insert")
 
@@ -50,7 +50,7 @@ Public Class DBQtyPrice
         Dim DBLoad As DBQtyPrice = Load(lstDBCondition)
         Dim bQueried As Boolean = False
         Dim sQuery As String = ""
-        Dim DBMainConnector As OleDbConnection = DBMgr.getDBConnection.getConnector
+        Dim DBMainConnector As OleDbConnection = DBMgr.getDBConnection.DBConnection
         bQueried = DBLoad.bGetQuery(DBName, lstDBCondition, sQuery, "Update")
 
         If bQueried Then

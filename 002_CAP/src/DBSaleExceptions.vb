@@ -55,7 +55,7 @@ Public Class DBSaleExceptions
             Dim bQueryGenerated As Boolean = False
             Dim sqlText As String = ""
             Dim sqlCmd As System.Data.OleDb.OleDbCommand
-            Dim sqlConn As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.getConnection
+            Dim sqlConn As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.DBConnection
 
             If ExceptID = 0 Then
                 lstDBCondition.Clear()

@@ -1,6 +1,15 @@
 Public Class DBSaleLine
     Inherits DBTable
     Private Const DBName = "SalesItemStoreNumber"
+    ''' <summary>
+    ''' DiscountType values as LineItem sets them: 0 none, 1 promo, 5 dollar discount, 6 percent discount.
+    ''' </summary>
+    Public Enum DiscountTypes
+        None = 0
+        PromoOff = 1
+        AmountOff = 5
+        PercentOff = 6
+    End Enum
 
     Public Property SalesID As Integer
     Public Property Store As Integer

@@ -74,7 +74,7 @@ Public Class DBSalesCode
 
 		Dim bQuery As Boolean = False
 		Dim sQuery As String = ""
-		Dim dbConnection As OleDb.OleDbConnection = CAP.Data.DBMgr.getDBConnection.GetOleDbConnection
+		Dim dbConnection As OleDb.OleDbConnection = CAP.Data.DBMgr.getDBConnection.DBConnection
 
 		'Save the infomartion into a database
 		If (dbSalesCode.SalesCode = "") Then

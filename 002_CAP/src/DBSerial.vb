@@ -97,7 +97,7 @@ Public Class DBSerial
             Dim strQuery As String = ""
 
             Dim tOleDbCommand As OleDbCommand
-            Dim tOLEDBConnection As OleDbConnection = DBMgr.getDBConnection.getLocalDBConnection()
+            Dim tOLEDBConnection As OleDbConnection = DBMgr.getDBConnection.DBConnection()
 
             If tDBSerial.InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
                 lstDBCondition.Clear()
@@ -199,7 +199,7 @@ Public Class DBSerial
 
         If bQueryStatus Then
             Try
-                tOLEDBConnection = DBMgr.getDBConnection.getLocalDBConnection()
+                tOLEDBConnection = DBMgr.getDBConnection.DBConnection()
 
                 tOleDbCommand = New OleDbCommand(strQuery, tOLEDBConnection)
 

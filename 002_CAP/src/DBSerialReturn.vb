@@ -51,7 +51,7 @@ Public Class DBSerialReturn
             Dim sCommand As String = ""
 
             Dim ocmdRequest As OleDbCommand
-            Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().Connection
+            Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().DBConnection
             bSuccess = dbCheckDBInit.bGetQuery(DBName, lstDBCondition, sCommand, "Insert")
 
             If bSuccess Then

@@ -64,7 +64,7 @@ Public Class DBShipping
 		Dim DBShipping As DBShipping = Load(lstDBCondition)
 		Dim bQuery As Boolean = False
 		Dim sQuery As String = ""
-		Dim dbConnection As OleDb.OleDbConnection = CAP.Data.DBMgr.getDBConnection.GetOleDbConnection
+		Dim dbConnection As OleDb.OleDbConnection = CAP.Data.DBMgr.getDBConnection.DBConnection
 		Dim dbComm As OleDb.OleDbCommand
 		If (DBShipping.InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase) Then
 			lstDBCondition.Clear()

@@ -426,7 +426,7 @@ Inherits DBTable
     ''' This always reads fresh from the table and does not touch the shared copy. Code that wants
     ''' the cached station should call getDBStation instead.
     ''' </summary>
-    Public Shared Function Load() As DBStations            'Load a dbstation object from the database
+    Public Shared Shadows Function Load() As DBStations            'Load a dbstation object from the database
         ' This selects the row whose Station column equals the station number from the local
         ' database settings, turned into text by CStr. For example, station 3 gives the condition
         ' Station = "3".

@@ -178,7 +178,7 @@ Public MustInherit Class DBTable
                 condition.value = FixLine(condition.value)
             Next
 
-            Dim dbObject = CAP.Data.DBMgr.getDBConnection.Connection
+            Dim dbObject = CAP.Data.DBMgr.getDBConnection.DBConnection
 
             If lDB.bGetQuery(TableName, lstDBCondition, query, "Select") Then
                 cmd = New OleDbCommand(query, dbObject)
@@ -213,7 +213,7 @@ Public MustInherit Class DBTable
             condition.value = FixLine(condition.value)
         Next
 
-        Dim dbObject = CAP.Data.DBMgr.getDBConnection.Connection
+        Dim dbObject = CAP.Data.DBMgr.getDBConnection.DBConnection
 
         If lDB.bGetQuery(TableName, lstDBCondition, query, "Select") Then
             cmd = New OleDbCommand(query, dbObject)

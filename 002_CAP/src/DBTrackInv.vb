@@ -62,7 +62,7 @@ Public Class DBTrackInv
             Dim sQuery As String = ""
 
             Dim oCommand As OleDbCommand
-            Dim odb As OleDbConnection = DBMgr.getDBConnection.ak()
+            Dim odb As OleDbConnection = DBMgr.getDBConnection.DBConnection()
 
             bCanCreateQuery = oDBTrackInv.bGetQuery(DBName, lstDBCondition, sQuery, "Insert")
             If bCanCreateQuery Then
@@ -88,7 +88,7 @@ Public Class DBTrackInv
             Return SaveResult.Failed
         End Try
     End Function
-    Public Shared Function LoadList(ByRef ARCode As String) As List(Of DBTrackInv)
+    Public Shared Shadows Function LoadList(ByRef ARCode As String) As List(Of DBTrackInv)
         Dim lstDBCondition As New List(Of DBCondition)
         Dim oDBCondition As DBCondition
         oDBCondition = New DBCondition("ARCode", "=", Trim(ARCode), "Where")
@@ -97,7 +97,7 @@ Public Class DBTrackInv
         Return LoadList(lstDBCondition)
     End Function
 
-    Public Shared Function LoadList(ByRef ARCode As String, ByVal oDate As Date) As List(Of DBTrackInv)
+    Public Shared Shadows Function LoadList(ByRef ARCode As String, ByVal oDate As Date) As List(Of DBTrackInv)
         Dim lstDBCondition As New List(Of DBCondition)
         Dim oDBCondition As DBCondition
         oDBCondition = New DBCondition("ARCode", "=", Trim(ARCode), "Where")
@@ -109,7 +109,7 @@ Public Class DBTrackInv
     End Function
 
 
-    Public Shared Function Load(ByRef Invoice As String) As DBTrackInv
+    Public Shared Shadows Function Load(ByRef Invoice As String) As DBTrackInv
         Dim oDBTrackInv As New DBTrackInv
         Dim lstDBCondition As New List(Of DBCondition)
         Dim oDBCondition As DBCondition

@@ -59,7 +59,7 @@ Public Class DBWorkOrder
         End If
 
         Dim oCommand As OleDbCommand
-        Dim odb As OleDbConnection = DBMgr.getDBConnection.ak()
+        Dim odb As OleDbConnection = DBMgr.getDBConnection.DBConnection()
 
         If oDBWorkOrder.InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
             oCriteriaList.Clear()
@@ -92,7 +92,7 @@ Public Class DBWorkOrder
         End If
     End Sub
 
-    Public Shared Function Load(ByRef HoldUID As Integer) As DBWorkOrder
+    Public Shared Shadows Function Load(ByRef HoldUID As Integer) As DBWorkOrder
         Dim lstDBCondition As New List(Of DBCondition)
         Dim oDBCondition As DBCondition
 

@@ -120,7 +120,7 @@ Public Class DBSale
             InDatabaseStatus = RecordInDatabaseStatus.RecordInDatabase
         End If
 
-        Dim oCon As OleDbConnection = DBMgr.getDBConnection.getConnection
+        Dim oCon As OleDbConnection = DBMgr.getDBConnection.DBConnection
         If InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
             DBConditions.Clear()
             BQueryCreated = TE.bGetQuery(DBSale.DBName, DBConditions, Query, "Insert")
@@ -204,7 +204,7 @@ Public Class DBSale
     End Sub
 
     Shared Function LastSaleID() As Integer
-        Dim oCon As OleDbConnection = DBMgr.getDBConnection.getConnection
+        Dim oCon As OleDbConnection = DBMgr.getDBConnection.DBConnection
 
         Dim sQuery = "SELECT MAX(SALEID)  AS SaleID, MAX(Invoice) + 1 AS Invoice From SALESHEAD" & Configuration.Common.Instance.StoreNumber & " WITH (nolock)"
         Dim oCmd = New OleDbCommand(sQuery, oCon)

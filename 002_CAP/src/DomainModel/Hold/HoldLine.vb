@@ -120,7 +120,7 @@ Public Class HoldLine
             .OrigPrice = Me.OriginalPrice
             .Price = Me.Price
             .Shipped = Me.Qty
-            .SCode = Me.SellingSalesCode.SellingSalesCode
+            .SCode = Me.SellingSalesCode.bs
             .SL = Me.SL
             If Me.Taxed = True Then
                 .TaxIt = "Y"
@@ -148,7 +148,7 @@ Public Class HoldLine
             .OrigPrice = Me.OriginalPrice
             .Price = Me.Price
             .Shipped = Me.Qty
-            .SCode = Me.SellingSalesCode.SellingSalesCode
+            .SCode = Me.SellingSalesCode.bs
             .SL = Me.SL
             If Me.Taxed = True Then
                 .TaxIt = "Y"

@@ -31,7 +31,7 @@ Public Class LayawayPayment
     ''' </summary>
     Public ReadOnly Property SalesCode As String
         Get
-            Return SellingSalesCode.SellingSalesCode
+            Return SellingSalesCode.bs
         End Get
     End Property
 

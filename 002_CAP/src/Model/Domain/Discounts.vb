@@ -63,11 +63,11 @@ Namespace Model.Domain
                         ' Every quantity or mix-and-match line of the same item is reset with
                         ' restoreListPrice, so the passes below price it afresh instead of on top
                         ' of earlier discounts.
-                        If lstLineItems(piLineNum).DiscountType = CAP.DomainModel.LineItem.eDiscountType.MixMatch Or lstLineItems(piLineNum).DiscountType = CAP.DomainModel.LineItem.eDiscountType.QtyPrice Then
+                        If lstLineItems(piLineNum).DiscountType = LineItem.DiscountTypeEnum.MM Or lstLineItems(piLineNum).DiscountType = LineItem.DiscountTypeEnum.Qty Then
                             lstLineItems(piLineNum).restoreListPrice()
                             For Each lineItem As LineItem In lstLineItems
                                 If lineItem.InventoryUID = lstLineItems(piLineNum).InventoryUID Then
-                                    If lineItem.DiscountType = CAP.DomainModel.LineItem.eDiscountType.MixMatch Or lineItem.DiscountType = CAP.DomainModel.LineItem.eDiscountType.QtyPrice Then
+                                    If lineItem.DiscountType = LineItem.DiscountTypeEnum.MM Or lineItem.DiscountType = LineItem.DiscountTypeEnum.Qty Then
                                         lineItem.restoreListPrice()
                                     End If
                                 End If

@@ -75,8 +75,8 @@ Public Class RecurringInvoiceFinder
     Public Shared Function Load() As List(Of RecurringInvoice)
         Dim ActiveList = New List(Of RecurringInvoice)()
         ' This is every hold of this type, with no status filter.
-        For Each val In HoldFinder.Load("Recurring Invoice")
-            Dim RecurringInvoice = New RecurringInvoice(val)
+        For Each oHold In HoldFinder.Load("Recurring Invoice")
+            Dim RecurringInvoice = New RecurringInvoice(oHold)
             ActiveList.Add(RecurringInvoice)
         Next
         Return ActiveList
@@ -89,8 +89,8 @@ Public Class SuspendFinder
 
     Public Shared Function Load() As List(Of Suspend)
         Dim SuspendList = New List(Of Suspend)()
-        For Each val In HoldFinder.Load("Suspend")
-            Dim Suspend = New Suspend(val)
+        For Each oHold In HoldFinder.Load("Suspend")
+            Dim Suspend = New Suspend(oHold)
             SuspendList.Add(Suspend)
         Next
         Return SuspendList

@@ -209,7 +209,7 @@ Namespace Model.Domain
                 Else
                     .Pulled = "N"
                 End If
-                .SCode = SalesCode.Code
+                .SCode = SalesCode.bs
                 .SubTotal = SubTotal
                 ' Exactly three tax slots are written, so lstTax needs at least three entries.
                 For x As Integer = 0 To 2

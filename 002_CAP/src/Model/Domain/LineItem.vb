@@ -3,6 +3,32 @@ Imports CAP.Configuration
 
 Namespace Model.Domain
 Public Class LineItem
+    ''' <summary>
+    ''' How a line was discounted (DiscountType): 0 none, 1 promo price, 2 quantity price, 7 mix and match.
+    ''' </summary>
+    Public Enum DiscountTypeEnum
+        notDefined = 0
+        Promo = 1
+        Qty = 2
+        MM = 7
+    End Enum
+    ''' <summary>
+    ''' The special lines' inventory UIDs, as the printers show them (SL codes).
+    ''' </summary>
+    Public Enum ITMtype
+        DP = -1
+        None = 0
+        NonStock = 1
+        RoA = 2
+        RoAL = 3
+        DI = 4
+        PR = 5
+        PO = 6
+        PVC = 7
+        PSC = 8
+        PVD = 9
+        RoALtax = 10
+    End Enum
     Public Property SellingSalesCode As SalesCode
     Public Property InventoryUID() As Int32
     Public Property DepartmentCode() As String

@@ -801,7 +801,7 @@ Public Class OposPrinter
         Call Printer.PrintNormal(PrinterStation.Receipt, Center + Now.ToString("d") + " " + Now.ToString("t") + vbCrLf)
     End Sub
 
-    Public Sub InvoiceNumberandDateTime(ByVal pSale As Sale) Implements IPrinter.InvoiceNumberandDateTime
+    Public Sub InvoiceNumberandDateTime(ByVal pSale As Sale)
         Dim printLn As String
 
         If pSale.Status = "V" Then
@@ -824,7 +824,7 @@ Public Class OposPrinter
 
     End Sub
 
-    Public Sub DateTime(ByVal pSale As Sale) Implements IPrinter.DateTime
+    Public Sub DateTime(ByVal pSale As Sale)
         Dim printLn As String
         ' Date and time are sent in one call, with the date centered and the time right-aligned.
         printLn = Center + pSale.SaleDate.ToString("d") + Right + pSale.SaleDate.ToString("t") + vbCrLf
@@ -833,18 +833,18 @@ Public Class OposPrinter
     End Sub
 
 
-    Public Sub DashedLinePrint() Implements IPrinter.DashedLinePrint
+    Public Sub DashedLinePrint()
         Dim printLn As String
         printLn = Chr(27) + "|cA" + "----------------------------------------" + vbCrLf
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
     End Sub
-    Public Sub LinePrint() Implements IPrinter.LinePrint
+    Public Sub LinePrint()
         Dim printLn As String
         printLn = Chr(27) + "|cA" + "________________________________________" + vbCrLf
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
     End Sub
 
-    Public Sub LineItemPrint(ByVal pSale As Sale) Implements IPrinter.LineItemPrint
+    Public Sub LineItemPrint(ByVal pSale As Sale)
         Dim lineData As String = ""
         For Each pLineItem As LineItem In pSale.getModelLineItems
 
@@ -888,7 +888,7 @@ Public Class OposPrinter
 
     End Sub
 
-    Public Sub PickListLineItemPrints(ByVal pSale As Sale) Implements IPrinter.PrickListLineItemPrints
+    Public Sub PickListLineItemPrints(ByVal pSale As Sale)
 
         Dim lineData As String = ""
         For Each pLineItem As LineItem In pSale.getModelLineItems
@@ -904,7 +904,7 @@ Public Class OposPrinter
 
     End Sub
 
-    Public Sub ItemCountPrint(ByVal pSale As Sale) Implements IPrinter.ItemCountPrint
+    Public Sub ItemCountPrint(ByVal pSale As Sale)
         Dim printLn As String
 
         ' Counts line items, not units: two lines of quantity 3 print "2".
@@ -913,7 +913,7 @@ Public Class OposPrinter
 
     End Sub
 
-    Public Sub RemarksPrint(ByVal pSale As Sale) Implements IPrinter.RemarksPrint
+    Public Sub RemarksPrint(ByVal pSale As Sale)
 
         ' Whitespace-only remarks are not printed.
         If Trim(pSale.Remarks).Length > 0 Then
@@ -923,7 +923,7 @@ Public Class OposPrinter
         End If
     End Sub
 
-    Public Sub SalesCodePrint() Implements IPrinter.SalesCodePrint
+    Public Sub SalesCodePrint()
         If CAP.Configuration.StationSettings.getInstance().Printer.PrintSalesCode Then
             Dim printLn As String
             ' The sales code is left-justified in an 8-wide column.
@@ -940,7 +940,7 @@ Public Class OposPrinter
         End If
     End Sub
 
-    Public Sub TotalsPrint(ByVal pSale As Sale) Implements IPrinter.TotalsPrint
+    Public Sub TotalsPrint(ByVal pSale As Sale)
         ' The currency code is passed to CreateSpecificCulture, so it must be a culture name that
         ' call accepts. The same holds for every other ToString("C") in this class.
         Dim printLn As String = Right + StyleSheet.getInstance().PrinterOutput.SubTotal + " " + ColumnPad(11, pSale.SubTotal.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), True) + " " + vbCrLf
@@ -963,7 +963,7 @@ Public Class OposPrinter
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
     End Sub
 
-    Public Sub TendersPrint(ByVal pSale As Sale) Implements IPrinter.TendersPrint
+    Public Sub TendersPrint(ByVal pSale As Sale)
         Dim printLn As String
         Dim containsTip As Boolean = False
         Dim tipAmount As Decimal
@@ -984,7 +984,7 @@ Public Class OposPrinter
 
     End Sub
 
-    Public Sub ChangeDuePrint(ByVal pSale As Sale) Implements IPrinter.ChangeDuePrint
+    Public Sub ChangeDuePrint(ByVal pSale As Sale)
         ' Change prints only when positive.
         If pSale.ChangeDue > 0 Then
             Dim printLn As String = Right + StyleSheet.getInstance().PrinterOutput.ChangeDue + " " + ColumnPad(11, pSale.ChangeDue.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), True) + " " + vbCrLf
@@ -992,7 +992,7 @@ Public Class OposPrinter
         End If
     End Sub
 
-    Public Sub YouSavedPrint(ByVal pSale As Sale) Implements IPrinter.YouSavedPrint
+    Public Sub YouSavedPrint(ByVal pSale As Sale)
         Dim printLn As String = ""
         ' The positive-discount check also keeps the percentage divisions below from dividing by
         ' zero.
@@ -1022,7 +1022,7 @@ Public Class OposPrinter
             End If
         End If
     End Sub
-    Public Sub BarcodePrint(ByVal pSale As Sale) Implements IPrinter.BarcodePrint
+    Public Sub BarcodePrint(ByVal pSale As Sale)
         ' Switching to twips makes the 400 height and 2000 width mean 1440ths of an inch, about
         ' 0.28 in by 1.39 in. The -2 alignment centers the barcode, and the text prints below it.
         Printer.MapMode = MapMode.Twips
@@ -1031,7 +1031,7 @@ Public Class OposPrinter
         Printer.MapMode = MapMode.Dots
     End Sub
 
-    Public Sub SignaturePrint(ByVal pSale As Sale) Implements IPrinter.SignaturePrint
+    Public Sub SignaturePrint(ByVal pSale As Sale)
         Dim printLn As String
         printLn = Left + vbCrLf + CAP.Configuration.StoreSettings.getInstance().PrintEDCSignatureLine40 + vbCrLf
 
@@ -1184,7 +1184,7 @@ Public Class OposPrinter
         Printer.PrintNormal(PrinterStation.Receipt, Left + Configuration.StoreSettings.getInstance().ReciptMessage + vbCrLf)
     End Sub
 
-    Public Sub LineItemGiftRec(ByVal pSale As Sale) Implements IPrinter.LineItemGiftRec
+    Public Sub LineItemGiftRec(ByVal pSale As Sale)
         Dim lineData As String = ""
 
         For Each pLineItem As LineItem In pSale.getModelLineItems

@@ -158,7 +158,7 @@ Namespace Model.Domain
         End Sub
 
         Private Sub BackupSQL()
-            Dim olecon = DBMgr.getDBConnection.getOLEDBConnection
+            Dim olecon = DBMgr.getDBConnection.DBConnection
             Dim bkp As New Microsoft.SqlServer.Management.Smo.Backup
             Dim cSrvConn As New Microsoft.SqlServer.Management.Common.ServerConnection(Configuration.DatabaseSettings.GetDatabaseSetting.Server _
                         , Configuration.DatabaseSettings.GetDatabaseSetting.UserName, Configuration.DatabaseSettings.GetDatabaseSetting.Password)

@@ -1226,11 +1226,11 @@ printSale:
         pDBSale.SalesID = SalesID
         pDBSale.Invoice = Invoice
         If SellingSalesCode Is Nothing Then
-            SellingSalesCode = SalesCode.Load(SalesCode.CurrentUser.Code)
+            SellingSalesCode = SalesCode.Load(SalesCode.CurrentUser.bs)
         Else
-            If SellingSalesCode.Code Is Nothing Then SellingSalesCode.Code = SalesCode.CurrentUser.Code
+            If SellingSalesCode.bs Is Nothing Then SellingSalesCode.bs = SalesCode.CurrentUser.bs
         End If
-        pDBSale.SCode = SellingSalesCode.Code()
+        pDBSale.SCode = SellingSalesCode.bs()
         pDBSale.sDate = SaleDate.ToString("yyyyMMdd")
         pDBSale.Station = Station
         pDBSale.Status = Status

@@ -435,16 +435,6 @@ Partial Public Class StyleSheet
         Public Property PrintGrid As cButton
         Public Property Dele As cButton
         Private Property pFont As Font
-        ''' <summary>
-        ''' These have no As clause, so they are typed Object. Any value can be stored, and reading
-        ''' one as text needs a conversion.
-        ''' </summary>
-        Private Property pTitle
-        Private Property pReference
-        Private Property pName
-        Private Property pSalesCode
-        Private Property pDate
-        Private Property pTotal
     End Class
 #End Region
 

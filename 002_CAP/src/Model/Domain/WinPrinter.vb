@@ -73,7 +73,7 @@ Namespace Model.Domain
 
 #Region "Destructor"
 
-        Public Sub Close()
+        Public Sub Close() Implements IPrinter.Close
 
         End Sub
 
@@ -81,7 +81,7 @@ Namespace Model.Domain
 
 #Region "Open Method"
 
-        Public Sub Open()
+        Public Sub Open() Implements IPrinter.Open
 
         End Sub
 
@@ -91,7 +91,7 @@ Namespace Model.Domain
 
         Private Property lICustomerSalesHistory As ICustomerSalesHistory
 
-        Public Sub PrintGrid(ByRef pICustomerSalesHistory As ICustomerSalesHistory)
+        Public Sub PrintGrid(ByRef pICustomerSalesHistory As ICustomerSalesHistory) Implements IPrinter.PrintGrid
 
             AddHandler Printer.PrintPage, AddressOf PrintGrid_PrintPage
             lICustomerSalesHistory = pICustomerSalesHistory
@@ -739,7 +739,7 @@ Namespace Model.Domain
         ''' Prints straight to the printer with no preview. The page handler never sets
         ''' HasMorePages, so the report is always one page.
         ''' </summary>
-        Public Sub printCashDrawerReport(ByRef IDrawer As CAP.PresentationModel.Interfaces.ICashDrawerReport)
+        Public Sub printCashDrawerReport(ByRef IDrawer As CAP.PresentationModel.Interfaces.ICashDrawerReport) Implements IPrinter.printCashDrawerReport
 
             AddHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
             pIDrawer = IDrawer
@@ -873,7 +873,7 @@ Namespace Model.Domain
         ''' Uses the same page handler as printCashDrawerReport, so the summary prints the same
         ''' page.
         ''' </summary>
-        Public Sub printCashDrawerReportSummary(ByRef IDrawer As CAP.PresentationModel.Interfaces.ICashDrawerReport)
+        Public Sub printCashDrawerReportSummary(ByRef IDrawer As CAP.PresentationModel.Interfaces.ICashDrawerReport) Implements IPrinter.printCashDrawerReportSummary
 
             AddHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
             pIDrawer = IDrawer
@@ -900,7 +900,7 @@ Namespace Model.Domain
         ''' The items are captured here from pSale. The header, date and customer are still read
         ''' from Sale.CurrentSale when the page is drawn.
         ''' </summary>
-        Public Sub PrintPickList(ByVal pSale As Sale)
+        Public Sub PrintPickList(ByVal pSale As Sale) Implements IPrinter.PrintPickList
 
             AddHandler Printer.PrintPage, AddressOf PrintPickList_PrintPage
 
@@ -1080,7 +1080,7 @@ Namespace Model.Domain
 
 #Region "Print Quote"
 
-        Public Sub PrintQuote(ByVal referance As String)
+        Public Sub PrintQuote(ByVal referance As String) Implements IPrinter.PrintQuote
             pReferance = referance
             AddHandler Printer.PrintPage, AddressOf PrintQuote_PrintPage
             Printer.Print()
@@ -1142,7 +1142,7 @@ Namespace Model.Domain
         ''' The page handlers read items, totals and customer from Sale.CurrentSale. oSale supplies
         ''' only the layaway hold reference.
         ''' </summary>
-        Public Sub PrintSale(ByVal pSale As Sale)
+        Public Sub PrintSale(ByVal pSale As Sale) Implements IPrinter.PrintSale
             AddHandler Printer.PrintPage, AddressOf PrintSale_PrintPage
             oSale = pSale
             Printer.Print()
@@ -1151,41 +1151,41 @@ Namespace Model.Domain
         ''' <summary>
         ''' When LineItem is True the signature copy is printed without the item list.
         ''' </summary>
-        Public Sub PrintSaleEDCCopy(ByVal pSale As Sale, ByVal LineItem As Boolean, EDCPrintOption As Boolean)
+        Public Sub PrintSaleEDCCopy(ByVal pSale As Sale, ByVal LineItem As Boolean, EDCPrintOption As Boolean) Implements IPrinter.PrintSaleEDCCopy
             AddHandler Printer.PrintPage, AddressOf PrintSaleEDCCopy_PrintPage
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
         End Sub
 
-        Public Sub PrintSaleLayaway(ByVal pSale As Sale)
+        Public Sub PrintSaleLayaway(ByVal pSale As Sale) Implements IPrinter.PrintSaleLayaway
             AddHandler Printer.PrintPage, AddressOf PrintSaleLayaway_PrintPage
             oSale = pSale
             Printer.Print()
         End Sub
 
-        Public Sub PrintSaleLayawaySig(ByVal pSale As Sale, ByVal LineItem As Boolean)
+        Public Sub PrintSaleLayawaySig(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleLayawaySig
             AddHandler Printer.PrintPage, AddressOf PrintSaleLayawaySig_PrintPage
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
         End Sub
 
-        Public Sub PrintSaleOnAccountCopy(ByVal pSale As Sale, ByVal LineItem As Boolean)
+        Public Sub PrintSaleOnAccountCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleOnAccountCopy
             AddHandler Printer.PrintPage, AddressOf PrintSaleOnAccountCopy_PrintPage
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
         End Sub
 
-        Public Sub PrintSaleReturnCopy(ByVal pSale As Sale, ByVal LineItem As Boolean)
+        Public Sub PrintSaleReturnCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleReturnCopy
             AddHandler Printer.PrintPage, AddressOf PrintSaleReturnCopy_PrintPage
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
         End Sub
 
-        Public Sub PrintSaleTaxExcemptCopy(ByVal pSale As Sale, ByVal LineItem As Boolean)
+        Public Sub PrintSaleTaxExcemptCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleTaxExcemptCopy
             AddHandler Printer.PrintPage, AddressOf PrintSaleTaxExcemptCopy_PrintPage
             oSale = pSale
             SigLineItem = LineItem
@@ -2597,7 +2597,7 @@ Exit_If:
 
 #Region "Save Work Order"
 
-        Sub SaveWorkOrder()
+        Sub SaveWorkOrder() Implements IPrinter.SaveWorkOrder
             AddHandler Printer.PrintPage, AddressOf PrintSale_PrintWorkOrder
             oSale = Sale.CurrentSale
             Printer.Print()
@@ -2750,7 +2750,7 @@ Exit_If:
         ''' <summary>
         ''' Gift receipt: same header as a receipt, items without unit prices, and no totals block.
         ''' </summary>
-        Public Sub PrintGiftRec(pSale As Sale)
+        Public Sub PrintGiftRec(pSale As Sale) Implements IPrinter.PrintGiftRec
             AddHandler Printer.PrintPage, AddressOf PrintGiftRec_PrintPage
             oSale = pSale
             Printer.Print()

@@ -37,7 +37,7 @@ Public Class Item
             Me.QOH = Math.Round(CDec(.QuantityOnHand), 2)
             ' Each row does its own department lookup, so building many rows means one load per
             ' item.
-            Me.DeptDescription = DAO.DBDepartment.Load(Me.DeptCode).Department
+            Me.DeptDescription = CAP.DBDepartment.Load(Me.DeptCode).Department
 
         End With
     End Sub
@@ -55,7 +55,7 @@ Public Class Item
             Me.ItemCost = Math.Round(.Cost, 2)
             Me.DeptCode = Trim(.DeptCode)
             Me.QOH = Math.Round(CDec(.QuanOH), 2)
-            Me.DeptDescription = DAO.DBDepartment.Load(Me.DeptCode).Department
+            Me.DeptDescription = CAP.DBDepartment.Load(Me.DeptCode).Department
         End With
     End Sub
 

@@ -1,4 +1,9 @@
 Namespace PresentationModel.Interfaces
+Public Enum CheckResult As Integer
+    Accept
+    Cancel
+End Enum
+
 Public Interface ICheck
     Property Amount As Decimal
     ReadOnly Property CheckNo As String

@@ -6,7 +6,7 @@ Public Interface IPriceCheck
     ''' <summary>
     ''' pItem and ID can be read and written. Lists and labels are write-only.
     ''' </summary>
-    Property pItem As Item
+    Property pItem As Model.Domain.Item
     Property ID As String
     WriteOnly Property Add() As ButtonFactory
 

@@ -264,19 +264,6 @@ Namespace PresentationModel.StyleSheet
             Public Property CountyTaxMsg As String
             Public Property Balance As String
             Public Property Currency As String
-            Public Property Rate As String
-
-            Public Property OfflineEDCWarning As String
-            Public Property CashDropQ As String
-
-            Public Property Void As String
-            Public Property Charges As String
-
-
-            Public Property Payment As String
-            Public Property PaymentType As String
-
-            Public Property Save As String
 
         End Class
 

@@ -383,19 +383,6 @@ Namespace PresentationModel.StyleSheet
 
         End Class
 
-        Partial Public Class cPriceCheck
-
-            Public Property Add As ButtonTemplate
-            ''' <summary>
-            ''' Private, as in cNumPad, so it is not exposed to callers.
-            ''' </summary>
-            Private Property Directory As String
-            Public Property Item As String
-            Public Property QoH As String
-            Public Property Description As String
-            Public Property Price As String
-
-        End Class
 
     End Class
 

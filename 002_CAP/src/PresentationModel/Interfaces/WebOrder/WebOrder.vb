@@ -20,6 +20,6 @@ Namespace PresentationModel.Interfaces.WebOrder
     End Interface
 
     Public Interface IWebOrderOverview
-        WriteOnly Property lstWebOrder() As List(Of WebOrder)
+        WriteOnly Property lstWebOrder() As List(Of Model.Domain.WebOrder)
     End Interface
 End Namespace
