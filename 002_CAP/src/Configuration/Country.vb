@@ -44,7 +44,7 @@ Public Class Country
     Public Sub New()
         Try
             pID = Common.Instance().Country
-            Dim dbLoc As String = CAP.Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\COUNTRY.SET"
+            Dim dbLoc As String = Global.CAP.Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\COUNTRY.SET"
 
             If System.IO.File.Exists(dbLoc) Then
                 Dim sr As System.IO.StreamReader

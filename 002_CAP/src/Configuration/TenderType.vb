@@ -63,7 +63,7 @@ Public Class TenderType
             Catch ex As ArgumentException
                 ' A repeated description is reported as a user error, and the tender is still
                 ' added to the ID table below.
-                ErrorHandlerContainer.ErrorHandler.ShowError(ex.ToString, "You may have a duplicate tender setup in your configuration.", CAP.PresentationModel.ErrorType.User)
+                ErrorHandlerContainer.ErrorHandler.ShowError(ex.ToString, "You may have a duplicate tender setup in your configuration.", Global.CAP.PresentationModel.ErrorType.User)
             End Try
             If lTender.TenderType <> 9 And lTender.TenderType <> 12 And lTender.TenderType <> 11 Then
                 mTenderLoadList.Add(lDBTenderTypes.ID, lTender)

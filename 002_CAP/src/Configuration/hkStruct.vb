@@ -109,7 +109,7 @@ Public Class HK
         ' Inserting after a Nothing LastChild puts the group first in an empty set.
         xnodeList(nodeCount - 1).InsertAfter(nNode, xnodeList(nodeCount - 1).LastChild)
     End Sub
-    Private Sub CreateXMLButton(ByRef Doc As XmlDocument, ByVal button As CAP.Configuration.HKB)
+    Private Sub CreateXMLButton(ByRef Doc As XmlDocument, ByVal button As Global.CAP.Configuration.HKB)
         Dim Root As XmlElement
         Root = Doc.DocumentElement
         Dim xNodeList As XmlNodeList

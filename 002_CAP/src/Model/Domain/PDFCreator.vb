@@ -800,56 +800,56 @@ Namespace Model.Domain
             Next
 
             If value.Emphasis.Count > 3 Then
-                Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.BoldItalic Or XFontStyle.Strikeout Or XFontStyle.Underline)
+                Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.BoldItalic Or XFontStyleEx.Strikeout Or XFontStyleEx.Underline)
             ElseIf value.Emphasis.Count > 2 Then
                 If boldone Then
                     If italices Then
                         If strikeout Then
-                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.BoldItalic Or XFontStyle.Strikeout)
+                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.BoldItalic Or XFontStyleEx.Strikeout)
                         Else
-                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.BoldItalic Or XFontStyle.Underline)
+                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.BoldItalic Or XFontStyleEx.Underline)
                         End If
                     Else
-                        Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Bold Or XFontStyle.Underline Or XFontStyle.Strikeout)
+                        Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Bold Or XFontStyleEx.Underline Or XFontStyleEx.Strikeout)
                     End If
                 Else
-                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Italic Or XFontStyle.Strikeout Or XFontStyle.Underline)
+                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Italic Or XFontStyleEx.Strikeout Or XFontStyleEx.Underline)
                 End If
             ElseIf value.Emphasis.Count > 1 Then
                 If boldone Then
                     If italices Then
-                        Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.BoldItalic)
+                        Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.BoldItalic)
                     Else
                         If strikeout Then
-                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Bold Or XFontStyle.Strikeout)
+                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Bold Or XFontStyleEx.Strikeout)
                         Else
-                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Bold Or XFontStyle.Underline)
+                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Bold Or XFontStyleEx.Underline)
                         End If
                     End If
 
                 Else
                     If italices Then
                         If strikeout Then
-                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Italic Or XFontStyle.Strikeout)
+                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Italic Or XFontStyleEx.Strikeout)
                         Else
-                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Italic Or XFontStyle.Underline)
+                            Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Italic Or XFontStyleEx.Underline)
                         End If
 
                     Else
-                        Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Underline Or XFontStyle.Strikeout)
+                        Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Underline Or XFontStyleEx.Strikeout)
                     End If
                 End If
             ElseIf value.Emphasis.Count > 0 Then
                 If boldone Then
-                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Bold)
+                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Bold)
                 ElseIf italices Then
-                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Italic)
+                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Italic)
                 ElseIf strikeout Then
-                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Strikeout)
+                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Strikeout)
                 ElseIf underline Then
-                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Underline)
+                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Underline)
                 Else
-                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyle.Regular)
+                    Return New XFont(value.Type, Convert.ToDouble(sizer), XFontStyleEx.Regular)
                 End If
             Else
                 Return New XFont(value.Type, Convert.ToDouble(sizer))

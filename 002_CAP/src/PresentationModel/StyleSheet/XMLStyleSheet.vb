@@ -139,6 +139,7 @@ Partial Public Class XMLStyleSheet
             CustomerAccountDetails = New cCustomerAccountDetails(FullXML, Level)
             WorkOrder = New cWorkOrder(FullXML, Level)
             WorkOrderInfo = New cWorkOrderInfo(FullXML, Level)
+            ChangeDue = New cChangeDue(FullXML, Level)
         End If
     End Sub
 
