@@ -1,0 +1,60 @@
+Imports System.IO
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' One CAP installation for the whole test run, as a program using the library would set it up:
+''' the registry settings (Mono keeps its own registry), a data folder copied from the shipped
+''' DataPath files, a database made from the shipped schema, and an IError that records errors.
+''' CAP reads its settings once per process, so every test shares this one setup.
+''' </summary>
+Public NotInheritable Class TestEnvironment
+    Private Shared ReadOnly Locker As New Object
+    Private Shared mReady As Boolean
+
+    Public Shared ReadOnly Property Root As String = Path.Combine(Path.GetTempPath(), "cap-tests")
+    Public Shared ReadOnly Property DataPath As String = Path.Combine(Root, "data")
+    Public Shared ReadOnly Property Errors As New RecordingError
+
+    Public Shared ReadOnly Property RepoRoot As String
+        Get
+            Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+            Do Until Directory.Exists(Path.Combine(dir, "002_CAP"))
+                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+            Loop
+            Return dir
+        End Get
+    End Property
+
+    Public Shared Sub Ready()
+        SyncLock Locker
+            If mReady Then Return
+            If Directory.Exists(Root) Then Directory.Delete(Root, True)
+            Directory.CreateDirectory(DataPath)
+            For Each f In Directory.GetFiles(Path.Combine(RepoRoot, "002_CAP", "src", "DataPath"))
+                File.Copy(f, Path.Combine(DataPath, Path.GetFileName(f)))
+            Next
+            SaveSetting("CAP Settings", "DATABASE", "Provider", "SQLOLEDB")
+            SaveSetting("CAP Settings", "DATABASE", "Server", Root)
+            SaveSetting("CAP Settings", "DATABASE", "DATAPATH", DataPath)
+            SaveSetting("CAP Settings", "DATABASE", "DBName", "CAPDATA8")
+            SaveSetting("CAP Settings", "DATABASE", "STATION", "1")
+            SaveSetting("CAP Settings", "DATABASE", "UserName", "sa")
+            SaveSetting("CAP Settings", "DATABASE", "Password", "")
+            CAP.ErrorHandlerContainer.ErrorHandler = New CAP.ErrorHandler(Errors)
+            mReady = True
+        End SyncLock
+    End Sub
+End Class
+
+''' <summary>
+''' The IError a program hands to CAP: here it keeps what was shown, for the tests to read.
+''' </summary>
+Public Class RecordingError
+    Implements CAP.PresentationModel.IError
+    Public ReadOnly Property Shown As New List(Of String)
+    Public Sub Show(psErrorText As String, psResolutionText As String, psErrorLevel As CAP.PresentationModel.ErrorType) Implements CAP.PresentationModel.IError.Show
+        Shown.Add(psErrorLevel.ToString() & ": " & psErrorText & " | " & psResolutionText)
+    End Sub
+End Class
