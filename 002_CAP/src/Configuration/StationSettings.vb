@@ -271,7 +271,7 @@ Namespace Configuration
                 Else
                     pPrintStationNum = True
                 End If
-                If oDBStation.InvOptSta = "N" Then
+                If oDBStation.InvOptStore = "N" Then
                     pPrintStoreNum = False
                 Else
                     pPrintStoreNum = True
@@ -286,7 +286,7 @@ Namespace Configuration
                 Else
                     pShipToARCode = True
                 End If
-                If oDBStation.InvOptARCode = "N" Then
+                If oDBStation.InvOptCPhone = "N" Then
                     pShipToPhone = False
                 Else
                     pShipToPhone = True
@@ -301,12 +301,12 @@ Namespace Configuration
                 Else
                     pShipToFirstName = True
                 End If
-                If oDBStation.InvOptFName = "N" Then
+                If oDBStation.InvOptBus = "N" Then
                     pShipToBusiness = False
                 Else
                     pShipToBusiness = True
                 End If
-                If oDBStation.InvOptFName = "N" Then
+                If oDBStation.InvOptAddr = "N" Then
                     pShipToAddress = False
                 Else
                     pShipToAddress = True

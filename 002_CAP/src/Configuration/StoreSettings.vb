@@ -510,9 +510,8 @@ Namespace Configuration
                 Else
                     pOhioTaxTables = False
                 End If
-                ' Date.Parse accepts only text it can read as a date, using the current culture.
-                ' Anything else throws, and every setting after this line keeps its default.
-                pMonthlyInv = Date.Parse(settingsIni.getvalue("INVENTORY", "Make End of Month BackUp of Inventory", ""))
+                ' Text that is not a date, using the current culture, leaves the date unset.
+                Date.TryParse(settingsIni.getvalue("INVENTORY", "Make End of Month BackUp of Inventory", ""), pMonthlyInv)
                 If settingsIni.getvalue("CREDITCARD", "Partial Approval", "") = "Yes" Then
                     pPartialApproval = True
                 Else

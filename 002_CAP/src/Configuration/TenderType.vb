@@ -99,11 +99,6 @@ Public Class TenderType
             Drawer = False
         End If
 
-        If UCase(pDBTenderType.EDC) = "Y" Then
-            Drawer = True
-        Else
-            Drawer = False
-        End If
         ExchangeRate = pDBTenderType.ExchangeRate
     End Sub
 
