@@ -1,0 +1,5 @@
+Namespace Model.Domain
+Public Enum UnzipResponse
+    Success
+End Enum
+End Namespace
