@@ -43,8 +43,21 @@ Public NotInheritable Class TestEnvironment
             SaveSetting("CAP Settings", "DATABASE", "UserName", "sa")
             SaveSetting("CAP Settings", "DATABASE", "Password", "")
             CAP.ErrorHandlerContainer.ErrorHandler = New CAP.ErrorHandler(Errors)
+            File.WriteAllBytes(Path.Combine(Root, "CAPDATA8.db"), New Byte() {})
+            Execute(File.ReadAllText(Path.Combine(RepoRoot, "002_CAP", "src", "schema.sql")))
+            Execute(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "seed.sql")))
             mReady = True
         End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' Runs SQL on CAP's own connection. The OleDb types stand both in CAP (the stand-in) and in
+    ''' System.Data, so this names neither.
+    ''' </summary>
+    Public Shared Sub Execute(ByVal sql As String)
+        Dim con As Object = CAP.Data.DBMgr.getDBConnection().DBConnection()
+        Dim cmd As Object = Activator.CreateInstance(con.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommand"), sql, con)
+        cmd.ExecuteNonQuery()
     End Sub
 End Class
 
