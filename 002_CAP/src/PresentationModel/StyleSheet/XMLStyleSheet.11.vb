@@ -75,9 +75,9 @@ Partial Public Class XMLStyleSheet
             ' PickList/background and PickList/click.
             tempString = XMLLevel & "/PickList"
             PickList = New ButtonTemplate(FullXML, tempString, Directory)
-            tempString = XMLLevel & "/Grid"
-            Dele = New ButtonTemplate(FullXML, tempString, Directory)
             tempString = XMLLevel & "/Delete"
+            Dele = New ButtonTemplate(FullXML, tempString, Directory)
+            tempString = XMLLevel & "/Grid"
             PrintGrid = New ButtonTemplate(FullXML, tempString, Directory)
 
         End Sub

@@ -144,8 +144,8 @@ Partial Public Class XMLStyleSheet
     End Sub
 
     ''' <summary>
-    ''' Only the sections from Common through HKModify are filled here; the rest stay Nothing. The
-    ''' document loaded here is local, so Save does not write it.
+    ''' Fills every section, as the parameterless constructor does. The document loaded here is
+    ''' local, so Save does not write it.
     ''' </summary>
     Public Sub New(file As String)
         'from saved file
@@ -170,6 +170,29 @@ Partial Public Class XMLStyleSheet
             ChangePassword = New cChangePassword(XML, lvl)
             HKConversion = New cHKConversion(XML, lvl)
             HKModify = New cHKModify(XML, lvl)
+            BPL = New cBPL(XML, lvl)
+            HKAddDept = New pHKAddDept(XML, lvl)
+            ThreeOpt = New cThreeOpt(XML, lvl)
+            SelReturn = New cSelReturn(XML, lvl)
+            PaidOut = New cPaidOut(XML, lvl)
+            PrinterOutput = New cPrinterOutput(XML, lvl)
+            LayawayManage = New cLayawayManage(XML, lvl)
+            LayawayCreate = New cLayawayCreate(XML, lvl)
+            CashDrawerReport = New cCashDrawerReport(XML, lvl)
+            CashDrawerResults = New cCashDrawerResults(XML, lvl)
+            WorkOrderChoice = New cWorkOrderChoice(XML, lvl)
+            QuoteChoice = New cQuoteChoice(XML, lvl)
+            ShipTo = New cShipTo(XML, lvl)
+            Suspend = New cSuspend(XML, lvl)
+            Registration = New cRegistration(XML, lvl)
+            ROA = New cROA(XML, lvl)
+            OpenROA = New cOpenROA(XML, lvl)
+            AgeVerify = New cAgeVerify(XML, lvl)
+            cancelTenders = New cCancelTenders(XML, lvl)
+            CustomerAccountDetails = New cCustomerAccountDetails(XML, lvl)
+            WorkOrder = New cWorkOrder(XML, lvl)
+            WorkOrderInfo = New cWorkOrderInfo(XML, lvl)
+            ChangeDue = New cChangeDue(XML, lvl)
         End If
     End Sub
 
