@@ -35,7 +35,9 @@ Public Class HotKeyFile
     End Property
     Public ReadOnly Property ZeroHotKeySet() As HotKeySet
         Get
-            ' Throws unless an entry has been added to lstHotKeySet, which starts empty.
+            ' Filled on first use: a HotKeySet made while the container is being built would ask
+            ' KeyContainer.Instance for a container that does not exist yet.
+            If lstHotKeySet.Count = 0 Then lstHotKeySet.Add(New HotKeySet)
             Return lstHotKeySet(0)
         End Get
     End Property

@@ -317,10 +317,10 @@ Public Class HKS
             AHKG = New HKG(xnDoc, "group")
             ALHKG.Add(AHKG)
         Next
-        ' The loop runs from Count - 1 to 3, so a set with fewer than 4 groups ends with 5: 2 read
-        ' plus 3 empty ones. Sets with 4 or more groups are unchanged.
+        ' A set with fewer than 4 groups is filled up to 4 with empty ones. Sets with 4 or more
+        ' groups are unchanged.
         If ALHKG.Count < 4 Then
-            For num As Integer = ALHKG.Count - 1 To 3
+            For num As Integer = ALHKG.Count To 3
                 Dim HKtest As New HKG
                 ALHKG.Add(HKtest)
 
