@@ -321,7 +321,16 @@ Public Class OnlineRegistrationSettings
             oRegistrationContract.StationNumber = DatabaseSettings.GetDatabaseSetting.Station
             oRegistrationContract.UserName = myRegistration.UserName
 
-            If Not myRegistration.RegisterDevice(AppName) Then
+            Dim pbChecked As Boolean = True
+            Try
+                Dim oRegistrationService As New RegistrationService.RegistrationServiceClient
+                myRegistration.RegistrationStatus = oRegistrationService.RegistrationCheck(oRegistrationContract)
+                oRegistrationService.Close()
+            Catch e As Exception
+                myRegistration.WriteToFile(e.Message)
+                pbChecked = False
+            End Try
+            If Not pbChecked Then
                 If Now <= myRegistration.ValidThrough Then
                     myRegistration.RegistrationStatus = RegistrationService.RegStatus.Accepted
                     Dim LDays As Long = DateDiff(DateInterval.Day, Now, myRegistration.ValidThrough)
