@@ -450,7 +450,7 @@ CREATE TABLE SalesCode (
     FullName varchar(50) DEFAULT '',
     Password varchar(100) DEFAULT '',
     Commission varchar(10) DEFAULT '',
-    Permissions varchar(50) DEFAULT '',
+    Permissions varchar(200) DEFAULT '',
     ARCode varchar(20) DEFAULT '',
     StaffDept varchar(10) DEFAULT '',
     LastPwd varchar(100) DEFAULT '',

@@ -13,7 +13,7 @@ Public NotInheritable Class TestEnvironment
     Private Shared ReadOnly Locker As New Object
     Private Shared mReady As Boolean
 
-    Public Shared ReadOnly Property Root As String = Path.Combine(Path.GetTempPath(), "cap-tests")
+    Public Shared ReadOnly Property Root As String = Path.Combine(Path.GetTempPath(), "cap-tests-" & Process.GetCurrentProcess().Id)
     Public Shared ReadOnly Property DataPath As String = Path.Combine(Root, "data")
     Public Shared ReadOnly Property Errors As New RecordingError
 

@@ -1,7 +1,8 @@
--- The rows every test starts from: store 1, station 1, the three basic tenders, one salesperson
--- and one taxable department.
-INSERT INTO Common (StoreNumber, CountryID, OrderOfLookup, TaxRate1) VALUES (1, 0, 'I', 8);
-INSERT INTO Stations (Station) VALUES (1);
+-- The rows every test starts from: store 1 (layaways configured), station 1 (store number, ship-to
+-- phone, business and address left off invoices), the three basic tenders, one salesperson and one
+-- taxable department.
+INSERT INTO Common (StoreNumber, CountryID, OrderOfLookup, TaxRate1, StartupFee, CancelFee, MinPercent, MinDollar, PullLayaway) VALUES (1, 0, 'I', 8, 5, 10, 10, 25, 'Y');
+INSERT INTO Stations (Station, InvOptStore, InvOptCPhone, InvOptBus, InvOptAddr) VALUES (1, 'N', 'N', 'N', 'N');
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (0, 'On Account', 0, 'N', 'N', 'Y');
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (1, 'Cash', 1, 'N', 'Y', 'Y');
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (2, 'Check', 2, 'N', 'Y', 'Y');

@@ -1,0 +1,69 @@
+Imports Xunit
+Imports CAP.Configuration
+
+Public Class SettingsTests
+    Public Sub New()
+        TestEnvironment.Ready()
+    End Sub
+
+    <Fact>
+    Public Sub SettingsCarryTheShippedFilesAndTheDatabaseRows()
+        Dim store = StoreSettings.getInstance()
+        Assert.Equal("I"c, store.SellByOrder)
+        Assert.True(store.PromptPriceOnHKIs0)
+        Assert.Equal(New Date(2026, 11, 30), store.MonthlyInv)
+        Assert.Equal(0, store.Country.ID)
+        Assert.False(store.Country.TaxInPrice)
+
+        Dim station = StationSettings.getInstance()
+        Assert.Equal("No", station.Printer.Ping)
+        Assert.Equal("Limited", station.POSDetail.NameDetailLevel)
+        Assert.False(station.Printer.PrintStoreNum)
+        Assert.True(station.Printer.PrintStationNum)
+        Assert.False(station.Printer.ShipToPhone)
+        Assert.True(station.Printer.ShipToARCode)
+        Assert.False(station.Printer.ShipToBusiness)
+        Assert.False(station.Printer.ShipToAddress)
+
+        Assert.Equal("Test Store", Registration.Instance.Company)
+        Assert.Equal("Springfield", Registration.Instance.City)
+
+        Dim layaway = LayawayConfiguration.Instance
+        Assert.Equal(5D, layaway.StartupFee)
+        Assert.Equal(25D, layaway.MinDollar)
+        Assert.True(layaway.PullLayaway)
+    End Sub
+
+    <Fact>
+    Public Sub IniValuesAreWrittenListedRenamedAndDeleted()
+        Dim settingsIni = INI.getInstance()
+        settingsIni.WriteData("TESTS", "Color", "Blue")
+        Assert.Equal("Blue", settingsIni.getvalue("TESTS", "Color"))
+        Assert.Contains("TESTS", CType(settingsIni.GetAllSections(), Object()))
+        Assert.True(settingsIni.RenameKey("TESTS", "Color", "Colour"))
+        Assert.Equal("Blue", settingsIni.getvalue("TESTS", "Colour"))
+        Assert.Equal("", settingsIni.getvalue("TESTS", "Color"))
+        settingsIni.DeleteData("TESTS", "Colour", Nothing)
+        Assert.Equal("gone", settingsIni.getvalue("TESTS", "Colour", "gone"))
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseSettingsSavedAreReadAfresh()
+        Dim settings = DatabaseSettings.GetDatabaseSetting()
+        settings.Save()
+        Dim fresh = CType(Activator.CreateInstance(GetType(DatabaseSettings), True), DatabaseSettings)
+        Assert.Equal(settings.Server, fresh.Server)
+        Assert.Equal(settings.DataPath, fresh.DataPath)
+        Assert.Equal(settings.DBName, fresh.DBName)
+        Assert.Equal(1, fresh.Station)
+    End Sub
+
+    <Fact>
+    Public Sub APermissionIsGrantedByItsCharacterOnly()
+        Dim line As String = New String("N"c, 200)
+        Dim granted As String = line.Remove(Permissions.PermissionFor.SellCashDrop, 1).Insert(Permissions.PermissionFor.SellCashDrop, ChrW(2))
+        Assert.True(Permissions.CheckPermission(granted, Permissions.PermissionFor.SellCashDrop))
+        Assert.False(Permissions.CheckPermission(granted, Permissions.PermissionFor.Sell_AddItemsInvt))
+        Assert.False(Permissions.CheckPermission(Nothing, Permissions.PermissionFor.SellCashDrop))
+    End Sub
+End Class
