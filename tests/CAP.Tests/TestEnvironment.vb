@@ -16,6 +16,7 @@ Public NotInheritable Class TestEnvironment
     Public Shared ReadOnly Property Root As String = Path.Combine(Path.GetTempPath(), "cap-tests")
     Public Shared ReadOnly Property DataPath As String = Path.Combine(Root, "data")
     Public Shared ReadOnly Property Errors As New RecordingError
+    Public Shared Property SmtpPort As Integer
 
     Public Shared ReadOnly Property RepoRoot As String
         Get
@@ -42,6 +43,16 @@ Public NotInheritable Class TestEnvironment
             SaveSetting("CAP Settings", "DATABASE", "STATION", "1")
             SaveSetting("CAP Settings", "DATABASE", "UserName", "sa")
             SaveSetting("CAP Settings", "DATABASE", "Password", "")
+            ' E-mail goes to an SMTP server on this machine (EmailTests starts one on this port).
+            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            probe.Start()
+            SmtpPort = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+            probe.Stop()
+            SaveSetting("CAP Settings", "EMAIL", "SMTPServer", "localhost")
+            SaveSetting("CAP Settings", "EMAIL", "SMPTPort", SmtpPort.ToString())
+            SaveSetting("CAP Settings", "EMAIL", "UserID", "till@example.com")
+            SaveSetting("CAP Settings", "EMAIL", "UserPasssword", "secret")
+            CAP.Configuration.INI.getInstance().WriteData("INVENTORY", "Add tracking for returned Items", "Yes")
             CAP.ErrorHandlerContainer.ErrorHandler = New CAP.ErrorHandler(Errors)
             File.WriteAllBytes(Path.Combine(Root, "CAPDATA8.db"), New Byte() {})
             Execute(File.ReadAllText(Path.Combine(RepoRoot, "002_CAP", "src", "schema.sql")))

@@ -105,8 +105,7 @@ Public Class CashDrawer
             ' Drops are stored negative, so summing today's rows in New gives the net change.
             Me.CashAmount = DropAmount * -1
             Me.CashDeposit = True
-            Me.Save()
-            Return CashDrawer.CashDropResult.Success
+            Return Me.Save()
         Catch ex As Exception
             Return CashDrawer.CashDropResult.Failed
         End Try
@@ -116,8 +115,7 @@ Public Class CashDrawer
             Me.CashTotal += AddAmount
             Me.CashAmount = AddAmount
             Me.CashDeposit = False
-            Me.Save()
-            Return CashDrawer.CashDropResult.Success
+            Return Me.Save()
         Catch ex As Exception
             Return CashDrawer.CashDropResult.Failed
         End Try
@@ -168,6 +166,7 @@ Public Class CashDrawer
         With tender
             .Amount = CashAmount
             .PaymentType = "Cash"
+            .TenderType = 1
         End With
         tSale.AddTender(tender)
 

@@ -94,15 +94,16 @@ Public Class Notes
     End Function
 
     ''' <summary>
-    ''' Reads the notes whose reference code is the customer's account code and copies the DBNotes
-    ''' fields into a new Notes object.
+    ''' Reads the customer's notes (file code "N", reference code the account code), joins their
+    ''' lines in line order and copies the DBNotes fields into a new Notes object.
     ''' </summary>
     Shared Function LoadCustomerNotes(ByVal ARCode As String) As Notes
         Dim Conditions As New List(Of DBCondition)
         Dim c As New DBCondition("REFCODE", "=", ARCode, "Where")
         Dim t As Notes = New Notes
         Conditions.Add(c)
-        c = New DBCondition("FILECODE", "=", ARCode, "N")
+        Conditions.Add(New DBCondition("FILECODE", "=", "N", "And"))
+        Conditions.Add(New DBCondition("LINENUM", "", "", "ORDER BY"))
         Dim n1 As DBNotes = DBNotes.LoadAllLines(Conditions)
 
         With n1

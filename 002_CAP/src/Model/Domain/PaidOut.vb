@@ -17,6 +17,8 @@ Public Class PaidOut
         ' code.
         Dim liThis As New LineItem
         liThis.SalePrice = pdAmount
+        liThis.Qty = 1
+        liThis.SetTax("0")
         liThis.InventoryUID = 6
         liThis.SL = "~POUT"
         Dim tThis As Tender
