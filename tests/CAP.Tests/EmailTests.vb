@@ -1,12 +1,15 @@
+Imports System.Diagnostics
 Imports System.IO
+Imports System.Net
+Imports System.Security.Cryptography.X509Certificates
 Imports Xunit
 Imports CAP.Configuration
 Imports CAP.PresentationModel
 Imports CAP.PresentationModel.Interfaces
 
 ''' <summary>
-''' E-mail goes over SMTP with STARTTLS to the server the EMAIL settings name: here Debian's
-''' aiosmtpd on this machine, started by the test with a certificate made for it.
+''' E-mail goes over SMTP with STARTTLS and a login to the server the EMAIL settings name: here
+''' Debian's Exim on this machine, started by the test with a certificate made for it.
 ''' </summary>
 Public Class EmailTests
     Private ReadOnly Dir As String = Path.Combine(TestEnvironment.Root, "mail")
@@ -23,6 +26,65 @@ Public Class EmailTests
         Dim pos As New RecordingMainPOS
         Call New CAP.Model.Domain.Email().Send(New List(Of String) From {"customer@example.com"}, Nothing, Nothing, "TL receipt", "Thank you", attached, pos)
         Return pos.Warning
+    End Function
+
+    <Fact>
+    Public Sub AnEmailReachesTheSmtpServer()
+        Dim cert As String = Path.Combine(Dir, "cert.pem"), key As String = Path.Combine(Dir, "key.pem"), conf As String = Path.Combine(Dir, "exim.conf")
+        Run("openssl", "req -x509 -newkey rsa:2048 -nodes -days 1 -subj /CN=localhost -keyout " & key & " -out " & cert)
+        ' Exim works as its own user: it writes its spool, log and mailbox under Dir and reads the key.
+        Run("chmod", "1777 " & Dir)
+        Run("chmod", "644 " & key)
+        ' Mono's SmtpClient asks for TLS 1.0; the login must match the EMAIL settings.
+        File.WriteAllLines(conf, {"primary_hostname = localhost", "local_interfaces = 127.0.0.1", "keep_environment =",
+            "spool_directory = " & Dir & "/spool", "log_file_path = " & Dir & "/spool/%slog",
+            "tls_advertise_hosts = *", "tls_certificate = " & cert, "tls_privatekey = " & key,
+            "tls_require_ciphers = NORMAL:+VERS-TLS1.0:+RSA:+SHA1", "acl_smtp_rcpt = rcpt",
+            "begin acl", "rcpt:", " accept authenticated = *", " deny",
+            "begin routers", "all:", " driver = accept", " transport = box",
+            "begin transports", "box:", " driver = appendfile", " directory = " & Dir & "/box", " maildir_format",
+            "begin authenticators", "login:", " driver = plaintext", " public_name = LOGIN", " server_prompts = Username:: : Password::",
+            " server_condition = ${if and{{eq{$auth1}{till@example.com}}{eq{$auth2}{secret}}}}"})
+        Dim server As Process = Process.Start("exim4", "-bdf -oX " & TestEnvironment.SmtpPort & " -C " & conf)
+        Dim trusted As New X509Certificate2(cert)
+        ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) trusted.Equals(New X509Certificate2(c))
+        Try
+            Dim box As String = Path.Combine(Dir, "box", "new")
+            Assert.True(WaitFor(Function() Listening()))
+            Assert.Null(Send("receipt.txt"))
+            Assert.True(WaitFor(Function() Directory.Exists(box) AndAlso Directory.GetFiles(box).Length > 0))
+            Dim mail As String = File.ReadAllText(Assert.Single(Directory.GetFiles(box)))
+            Assert.Contains("Subject: TL receipt", mail)
+            Assert.Contains("From: till@example.com", mail)
+            Assert.Contains("receipt.txt", mail)
+        Finally
+            ServicePointManager.ServerCertificateValidationCallback = Nothing
+            server.Kill()
+            server.WaitForExit()
+        End Try
+    End Sub
+
+    Private Shared Sub Run(ByVal command As String, ByVal arguments As String)
+        Dim p As Process = Process.Start(command, arguments)
+        p.WaitForExit()
+        Assert.Equal(0, p.ExitCode)
+    End Sub
+
+    Private Shared Function WaitFor(ByVal done As Func(Of Boolean)) As Boolean
+        For tries As Integer = 1 To 100
+            If done() Then Return True
+            Threading.Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+
+    Private Shared Function Listening() As Boolean
+        Try
+            Call New Sockets.TcpClient("localhost", TestEnvironment.SmtpPort).Close()
+            Return True
+        Catch ex As Sockets.SocketException
+            Return False
+        End Try
     End Function
 
     <Fact>
