@@ -58,7 +58,7 @@ Public Class TillTests
     Public Sub AWebOrderIsProcessedIntoASavedSale()
         TestEnvironment.Execute("INSERT INTO Names (NameID, arcode, FIRSTNAME, LASTNAME) VALUES (9102, 'TLWEB', 'Wendy', 'Webb')")
         TestEnvironment.Execute("INSERT INTO SalesHead1 (SaleID, Invoice, SaleDate, ARCode, TotalSale, SubTotal, Status, Station) " &
-                                "SELECT IFNULL(MAX(SaleID), 0) + 1, IFNULL(MAX(Invoice), 0) + 1, '20250102', 'TLWEB', 30, 30, 'W', 1 FROM SalesHead1")
+                                "SELECT IFNULL(MAX(SaleID), 0) + 1, printf('%07d', IFNULL(MAX(CAST(Invoice AS INTEGER)), 0) + 1), '20250102', 'TLWEB', 30, 30, 'W', 1 FROM SalesHead1")
         Dim order As WebOrder = Assert.Single(WebOrder.GetWOrder(), Function(w) Trim(w.LastName) = "Webb")
         Assert.Equal("01/02/2025", order.SaleDate)
         order.WebOrderProcessed(order.Invoice)
