@@ -52,6 +52,7 @@ Public NotInheritable Class TestEnvironment
             SaveSetting("CAP Settings", "EMAIL", "SMPTPort", SmtpPort.ToString())
             SaveSetting("CAP Settings", "EMAIL", "UserID", "till@example.com")
             SaveSetting("CAP Settings", "EMAIL", "UserPasssword", "secret")
+            ' Returns are tracked, so Sale.Save also saves the internal-use sale of items not put back in stock.
             CAP.Configuration.INI.getInstance().WriteData("INVENTORY", "Add tracking for returned Items", "Yes")
             CAP.ErrorHandlerContainer.ErrorHandler = New CAP.ErrorHandler(Errors)
             File.WriteAllBytes(Path.Combine(Root, "CAPDATA8.db"), New Byte() {})
