@@ -64,7 +64,7 @@ Public Class DBSaleExceptions
                 Dim cmdText = "SELECT Max(ExceptID)  as LastExceptID FROM SaleExceptions"
                 Dim cmd As New System.Data.OleDb.OleDbCommand(cmdText, sqlConn)
                 Dim reader As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader
-                If reader.Read Then ExceptID = reader("LastExceptID") + 1
+                If reader.Read Then ExceptID = If(IsDBNull(reader("LastExceptID")), 0, reader("LastExceptID")) + 1
 
             Else
                 bQueryGenerated = cnt.bGetQuery("SaleExceptions", lstDBCondition, sqlText, "Update")

@@ -129,8 +129,8 @@ Public Class DBSale
             Dim oCmd = New OleDbCommand(_Query, oCon)
             Dim oRs = oCmd.ExecuteReader
             If oRs.Read = True Then
-                SalesID = oRs("SaleID")
-                Invoice = oRs("Invoice")
+                SalesID = If(IsDBNull(oRs("SaleID")), 1, oRs("SaleID"))
+                Invoice = If(IsDBNull(oRs("Invoice")), "1", oRs("Invoice"))
                 While Invoice.Length < 7
                     Invoice = "0" & Invoice
                 End While
