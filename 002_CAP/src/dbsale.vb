@@ -210,7 +210,7 @@ Public Class DBSale
         Dim oCmd = New OleDbCommand(sQuery, oCon)
         Dim oRs = oCmd.ExecuteReader
         If oRs.Read Then
-            Return oRs("SaleID")
+            Return If(IsDBNull(oRs("SaleID")), 0, oRs("SaleID"))
         End If
     End Function
 
