@@ -20,6 +20,7 @@ Public Class DBShipping
 	Public Sub New()
 		ARCode = "Empty"
 		ID = -1
+		Flag = " "c
 	End Sub
 
 	Public Sub Initalize(ByRef pReader As OleDb.OleDbDataReader)

@@ -89,7 +89,7 @@ Namespace Model.Domain
 
             End With
             
-            ' The lookup matches on all six copied fields together.
+            ' The lookup matches on all six copied fields together, and on the blank Flag Save stores.
             If DBSE.CheckIfExists Then
                 Return True
             Else

@@ -65,7 +65,6 @@ Namespace Model.Domain
 
         Private Shared Function Initialize(lDBNames As DBNames) As Customer
             Dim tmpCustomer As New Customer
-            Dim tmpAddress As New Address(tmpCustomer)
             With tmpCustomer
                 .ARCode = lDBNames.Arcode
                 .Business = lDBNames.Business
@@ -100,6 +99,7 @@ Namespace Model.Domain
 
                 ' The row's own address goes first in the list, ahead of the stored addresses, but
                 ' only when its Line1 is not blank.
+                Dim tmpAddress As New Address(tmpCustomer)
                 If Trim(tmpAddress.Line1) <> "" Then
                     .Address.Insert(0, tmpAddress)
                 End If
