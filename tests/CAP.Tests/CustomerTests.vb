@@ -43,4 +43,39 @@ Public Class CustomerTests
         Assert.DoesNotContain("CU801", active)
         Assert.Contains("CU802", active)
     End Sub
+
+    <Fact>
+    Public Sub PaymentOnAccountLowersTheBalanceAndClosesTheInvoice()
+        TestEnvironment.Execute("INSERT INTO Names (NameID, arcode, LASTNAME, BALANCE) VALUES (900, 'CU900', 'Dunn', 0)")
+        Sale.ResetSale()
+        Sale.SetCustomerForSale("CU900")
+        Dim goods As New LineItem("01", 50D, 0D, "General", "0"c)
+        Dim charge As New OnAccount(50D, "CU900")
+        Sale.CurrentSale.Save(False)
+        Assert.Equal(50D, Customer.Load("CU900").Balance)
+        Dim open = ROAList.getList("CU900")
+        Assert.Equal(50D, open.Single().AmountDue)
+
+        Pay(open(0), 20D, False)
+        Assert.Equal(30D, Customer.Load("CU900").Balance)
+        Assert.Equal(30D, ROAList.getList("CU900").Single().AmountDue)
+        Dim track As DBTrackInv = DBTrackInv.LoadList("CU900").Single()
+        Assert.Equal(open(0).Invoice, Trim(track.ApplyTo))
+        Assert.Equal("N"c, track.PaidInFull)
+
+        Pay(open(0), 10D, False)
+        Assert.Equal(20D, ROAList.getList("CU900").Single().AmountDue)
+        Pay(open(0), 20D, True)
+        Assert.Equal(0D, Customer.Load("CU900").Balance)
+        Assert.Empty(ROAList.getList("CU900"))
+    End Sub
+
+    Private Shared Sub Pay(invoice As ROAList, amount As Decimal, inFull As Boolean)
+        Sale.ResetSale()
+        Sale.SetCustomerForSale("CU900")
+        OnAccountItem.AddToSale(amount, "payment")
+        Sale.CurrentSale.sROAInvoice = New List(Of ROAInvoice) From {New ROAInvoice(invoice) With {.AmountApplied = amount, .PaidInFull = inFull}}
+        Dim check As New Check(amount, "101")
+        Sale.CurrentSale.Save(False)
+    End Sub
 End Class

@@ -47,17 +47,17 @@ Namespace PresentationModel
       'First check the data in DBTrackInv to see if there is any amount owed.
       'Second check the data in DBSale and if the sale invoice can not be found in DBTrackInv just add it to the to be sent list.
       For Each trackInvRow In tSaleList
+        Dim amountPaid As Decimal = 0
         For Each singleSale In mTrackList
-          ' Each unpaid matching tracking row adds its own entry.
+          ' The payments applied to the invoice add up, and one paid in full leaves it out.
           If singleSale.ApplyTo = trackInvRow.Invoice Then
-            If singleSale.PaidInFull <> "Y" Then mList.Add(SaveInvoice(trackInvRow, singleSale.Amount))
-            ' Set on any match, so a fully paid invoice is left out.
-            boolProceed = False
+            amountPaid += singleSale.Amount
+            If singleSale.PaidInFull = "Y" Then boolProceed = False
           End If
         Next
 
         If boolProceed = True Then
-          mList.Add(SaveInvoice(trackInvRow))
+          mList.Add(SaveInvoice(trackInvRow, amountPaid))
         End If
 
         boolProceed = True

@@ -1115,12 +1115,12 @@ printSale:
         If oDBSale.Status <> "P" Then
             If Customer IsNot Nothing Then
                 If Trim(Customer.ARCode).Length > 0 Then
-                    For Each LI In getLineItems
+                    For Each LI In lstLineItems
                         Dim lastSale As Date = Now
                         ' ROA lines are left out of the customer's sales total and last sale date.
                         If Trim(LI.SL) <> "~ROA" Then
                             Customer.LastSaleDate = lastSale
-                            Customer.TotalSales += LI.Total
+                            Customer.TotalSales += LI.LineTotal
                         End If
                     Next
                     filex.WriteLine("Customer Start")
