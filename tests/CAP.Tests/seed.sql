@@ -1,9 +1,10 @@
 -- The rows every test starts from: store 1, station 1, the three basic tenders, one salesperson
--- and one taxable department.
+-- and one taxable department. CAP stores a salesperson's password encrypted (DBSalesCode.EncryptPassword,
+-- keyed by code, store and short cut): '01' / 'AB' in store 1 logs in with '1234'.
 INSERT INTO Common (StoreNumber, CountryID, OrderOfLookup, TaxRate1) VALUES (1, 0, 'I', 8);
 INSERT INTO Stations (Station) VALUES (1);
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (0, 'On Account', 0, 'N', 'N', 'Y');
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (1, 'Cash', 1, 'N', 'Y', 'Y');
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (2, 'Check', 2, 'N', 'Y', 'Y');
-INSERT INTO SalesCode (SalesCode, StoreNumber, ShortCut, FullName, Password, Permissions, ResetPwdDate) VALUES ('01', 1, 'AB', 'Ann Baker', '1234', 'YYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYY', '2099-12-31');
+INSERT INTO SalesCode (SalesCode, StoreNumber, ShortCut, FullName, Password, Permissions, ResetPwdDate) VALUES ('01', 1, 'AB', 'Ann Baker', 'BD20832811ABAB53974C38D2CE88BAD2', 'YYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYY', '2099-12-31');
 INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('01', 'General', 'A');
