@@ -94,7 +94,9 @@ Public Class Backup
             Next
 
             For Each s As String In mBackupList
-                Dim filename As String = s.Substring(s.LastIndexOf("\") + 1)
+                ' The name was taken after the last "\" only, so off Windows a folder's file (listed with "/") was sent
+                ' under its whole path.
+                Dim filename As String = s.Substring(s.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
                 ftpUploader.Upload(s, dir & "/" & filename)
             Next
         Else
@@ -182,11 +184,14 @@ Public Class Backup
             Next
 
         Else
+            ' SFTPDelete was given each bare folder name, which the server takes from the login folder, so the
+            ' folder FTPUpload sends to (the whole path) was never pruned. It now prunes that folder once.
             For Each lDirectory As String In ftpList
                 If Len(lDirectory) > 0 Then
-                    sFTPUploader.SFTPDelete(lDirectory)
+                    dir = dir & "/" & lDirectory
                 End If
             Next
+            sFTPUploader.SFTPDelete(dir)
 
         End If
 
@@ -214,7 +219,8 @@ Public Class Backup
     ''' </summary>
     Public Sub CopyFile(ByVal s As String)
         Try
-            Dim filename As String = s.Substring(s.LastIndexOf("\") + 1)
+            ' As in FTPUpload: the name is what follows the last "\" or "/" (it was "\" only).
+            Dim filename As String = s.Substring(s.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
 
             If Not Directory.Exists(Me.mLocalDirectory) Then
                 Directory.CreateDirectory(Me.mLocalDirectory)

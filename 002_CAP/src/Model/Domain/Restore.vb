@@ -101,7 +101,8 @@ Namespace Model.Domain
                 Try
                     If Not IsInsideRestorePath(RestorePath & "\" & entry.FileName) Then Continue For
                     entry.Extract(RestorePath, ExtractExistingFileAction.OverwriteSilently)
-                    If entry.FileName.Contains("sqlbackup/" & DatabaseSettings.GetDatabaseSetting.DBName) Then zipList.Add(RestorePath & entry.FileName)
+                    ' The separator was missing here, so SQLRestore looked for the .bak beside RestorePath, not in it.
+                    If entry.FileName.Contains("sqlbackup/" & DatabaseSettings.GetDatabaseSetting.DBName) Then zipList.Add(RestorePath & "\" & entry.FileName)
                 Catch ex As Ionic.Zip.BadReadException
                     Dim w As StreamWriter = File.AppendText(RestorePath & "\unziperror.log")
                     If Not IO.File.Exists(RestorePath & "\unziperror.log") Then IO.File.Create(RestorePath & "\unziperror.log")
@@ -134,10 +135,13 @@ Namespace Model.Domain
                 End If
             Next
             backupfile = backupfile.Replace("/", "\")
-            If Not IO.Directory.Exists("c:\backup") Then IO.Directory.CreateDirectory("c:\backup")
-            If IO.File.Exists("c:\backup\rest.bak") Then IO.File.Delete("c:\backup\rest.bak")
-            IO.File.Move(backupfile, "c:\backup\rest.bak")
-            If IO.File.Exists("c:\backup\rest.bak") Then
+            ' This folder was "c:\backup": Mono maps backslashes but not drive letters, so off Windows that named a
+            ' folder "c:\backup" in the working directory. "\backup" is the root of the program's drive (C: as installed),
+            ' /backup off Windows.
+            If Not IO.Directory.Exists("\backup") Then IO.Directory.CreateDirectory("\backup")
+            If IO.File.Exists("\backup\rest.bak") Then IO.File.Delete("\backup\rest.bak")
+            IO.File.Move(backupfile, "\backup\rest.bak")
+            If IO.File.Exists("\backup\rest.bak") Then
                 ' Saves the current database before it is dropped. Two runs on the same day target
                 ' the same dated file.
                 BackupSQL()
@@ -147,13 +151,13 @@ Namespace Model.Domain
                 ' The drop fails while sessions are still connected.
                 server.KillAllProcesses(DatabaseSettings.GetDatabaseSetting.DBName)
                 server.Databases(DatabaseSettings.GetDatabaseSetting.DBName).Drop()
-                rst.Devices.AddDevice("c:\backup\rest.bak", Microsoft.SqlServer.Management.Smo.DeviceType.File)
+                rst.Devices.AddDevice("\backup\rest.bak", Microsoft.SqlServer.Management.Smo.DeviceType.File)
                 rst.Database = DatabaseSettings.GetDatabaseSetting.DBName
                 ' Leaves the restored database online and usable.
                 rst.NoRecovery = False
                 rst.SqlRestore(server)
                 server.ConnectionContext.Disconnect()
-                IO.File.Delete("c:\backup\rest.bak")
+                IO.File.Delete("\backup\rest.bak")
             End If
         End Sub
 
@@ -163,7 +167,7 @@ Namespace Model.Domain
             Dim cSrvConn As New Microsoft.SqlServer.Management.Common.ServerConnection(Configuration.DatabaseSettings.GetDatabaseSetting.Server _
                         , Configuration.DatabaseSettings.GetDatabaseSetting.UserName, Configuration.DatabaseSettings.GetDatabaseSetting.Password)
             Dim server As New Microsoft.SqlServer.Management.Smo.Server(cSrvConn)
-            Dim backuppath = "c:\backup"
+            Dim backuppath = "\backup" ' was "c:\backup", see SQLRestore
             bkp.Action = Microsoft.SqlServer.Management.Smo.BackupActionType.Database
             bkp.Database = DatabaseSettings.GetDatabaseSetting.DBName
             If Not IO.Directory.Exists(backuppath) Then IO.Directory.CreateDirectory(backuppath)
