@@ -30,6 +30,7 @@ namespace AutoBackup
             this.tmrAutoDailyReport.Stop();
 
             var frmConfig = new frmConfiguration();
+            frmConfig.ShowDialog();
 
             this.tmrAutoDailyReport.Start();
         }
