@@ -20,6 +20,7 @@ namespace AutoBackup
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining | System.Runtime.CompilerServices.MethodImplOptions.NoOptimization)]
         private void CloseToolStripMenuItem_Click(object sender, EventArgs e)
         {
+            niCAPBackup.Visible = false;
             ProjectData.EndApp();
         }
 
