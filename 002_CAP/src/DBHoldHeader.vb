@@ -174,9 +174,9 @@ Public Class DBHoldHeader
             Next
             SQL = ReplaceLine(SQL, "@TaxCount", TaxCount, False)
             If Tax(0).Amount > 0 Then
-                SQL = ReplaceLine(SQL, "@Taxed", "'Y'", False)
+                SQL = ReplaceLine(SQL, "@Taxed", "Y", False)
             Else
-                SQL = ReplaceLine(SQL, "@Taxed", "'N'", False)
+                SQL = ReplaceLine(SQL, "@Taxed", "N", False)
             End If
             SQL = ReplaceLine(SQL, "@Remarks", Remarks, False)
             SQL = ReplaceLine(SQL, "@ItemCount", ItemCount, False)

@@ -258,6 +258,7 @@ CREATE TABLE HoldHeader (
     TaxTax3 decimal(12,2) DEFAULT 0,
     TaxCode3 char(1) DEFAULT '',
     TaxCount int DEFAULT 0,
+    Taxed char(1) DEFAULT '',
     Remarks char(1) DEFAULT '',
     ItemCount int DEFAULT 0,
     "Status" char(1) DEFAULT '',

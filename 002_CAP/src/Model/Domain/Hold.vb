@@ -77,10 +77,12 @@ Namespace Model.Domain
                     lstTax(x).Taxs = .Tax(x).Tax
                     lstTax(x).Code = .Tax(x).Code
                 Next
-                ' Only these three codes get a name; any other code leaves TransType as it was.
+                ' Only these codes get a name; any other code leaves TransType as it was.
                 Select Case .TransType
                     Case "S"c
                         TransType = "Suspend"
+                    Case "W"c
+                        TransType = "Work Order"
                     Case "R"c
                         TransType = "Recurring Invoice"
                     Case "L"c
@@ -232,14 +234,14 @@ Namespace Model.Domain
             End With
 
             lHold.Save()
-            ' The UID is read back after the header is saved so every line is stored under it.
+            ' The UID and the reference (a new header's gets its UID appended) are read back after
+            ' the header is saved, so every line is stored under them.
             HoldUID = lHold.HoldUID
+            Reference = lHold.Reference
 
             For Each lHoldLine As DomainModel.Hold.HoldLine In lstLines
                 lHoldLine.HoldUID = lHold.HoldUID
-                ' Lines are keyed by the trimmed ARCode and HoldUID together, e.g. "AB1 " and 42
-                ' give "AB142".
-                lHoldLine.Save(Trim(lHold.ARCode) & Trim(lHold.HoldUID))
+                lHoldLine.Save(Reference)
             Next
 
         End Sub

@@ -193,6 +193,8 @@ Public Class LineItem
             DepartmentCode = .Department
             Description = .Description
 
+            ' ListPrice first: the discount setters work from it.
+            ListPrice = .OriginalPrice
             DiscountAmount = .OriginalPrice - .Price          'Unit Discount
             If .OriginalPrice = 0 Then
                 DiscountPercent = 0
@@ -206,7 +208,6 @@ Public Class LineItem
 
 
             Qty = .Qty
-            ListPrice = .OriginalPrice
             SalePrice = .Price
             ' LineTax and LineTotal are assigned after Qty and SalePrice so the held amounts
             ' replace those the setters recompute.
@@ -220,7 +221,8 @@ Public Class LineItem
             LineNum = .LineNum
             Item = CAP.Model.Domain.Item.GetItemViaSL(.SL)
 
-            TaxCode = Item.TaxCode
+            ' Non-stock lines (department sales, discounts) have no item.
+            If Item IsNot Nothing Then TaxCode = Item.TaxCode
 
             Vendor = .Vendor
 

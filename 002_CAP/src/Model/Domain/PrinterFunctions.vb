@@ -404,8 +404,8 @@ Namespace Model.Domain
             Dim printers As PrinterContainer = PrinterContainer.Instance()
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
-            'prints pick list
-            printers.Printer(printerFunctions.PickList).PrintPickList(pSale)
+            'prints pick list; with no printer set up (slot 0 empty) nothing prints, as in PrintSale
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.PickList).PrintPickList(pSale)
         End Sub
 
 

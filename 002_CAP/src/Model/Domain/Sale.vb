@@ -1150,11 +1150,11 @@ printSale:
 
 
 
-                    If HoldTrans.TransType = "W" Then
+                    If HoldTrans.TransType = "Work Order" Then
                         Dim pWOrder As DBWorkOrder = DBWorkOrder.Load(HoldUID)
                         pWOrder.Status = "F"c
                         pWOrder.Save()
-                    ElseIf HoldTrans.TransType = "L" Then
+                    ElseIf HoldTrans.TransType = "Layaway" Then
                         Dim pLayaway As New Layaway(HoldReference)
                         pLayaway.LayawayFinalize()
                     End If
