@@ -317,11 +317,8 @@ Public Class LayawayLoad
         Else
             Deposit = TotalSale * (Configuration.MinPercent / 100)
         End If
-        Dim tmphold = New Hold(Sale.CurrentSale)
-        ' The hold UID and AR code are used as a DateTime format string, so any format letters in
-        ' them become date parts. The formatted text must be at least 14 characters long for
-        ' Substring to succeed.
-        Reference = (Now.ToString(CStr(tmphold.HoldUID) & Sale.CurrentSale.Customer.ARCode)).Substring(0, 14)
+        ' The date and time to the second (14 characters); saving the hold appends its new UID.
+        Reference = Now.ToString("yyyyMMddHHmmss")
         LayawayFee = Configuration.StartupFee
         ' For example, a startup fee of 5 plus a deposit of 25 gives a minimum payment of 30.
         MinimumPayment = LayawayFee + Deposit
