@@ -17,6 +17,10 @@ Namespace Model.Domain
 
 #Region "Fields"
 
+        ''' <summary>
+        ''' One PrintDocument serves every job. Each job adds its page handler, prints, and removes
+        ''' the handler again, so the next job draws only its own pages.
+        ''' </summary>
         Private Printer As Drawing.Printing.PrintDocument
         Private pFont As CAP.DomainModel.Font
         ''' <summary>
@@ -102,6 +106,7 @@ Namespace Model.Domain
             Dim pPrintPreview As New PrintPreviewDialog
             pPrintPreview.Document = Printer
             pPrintPreview.ShowDialog()
+            RemoveHandler Printer.PrintPage, AddressOf PrintGrid_PrintPage
         End Sub
 
         Private Sub PrintGrid_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
@@ -744,6 +749,7 @@ Namespace Model.Domain
             AddHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
             pIDrawer = IDrawer
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
         End Sub
 
         'Print Drawer Report
@@ -878,6 +884,7 @@ Namespace Model.Domain
             AddHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
             pIDrawer = IDrawer
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
         End Sub
 #End Region
 
@@ -907,6 +914,7 @@ Namespace Model.Domain
             lstLineItems = pSale.getModelLineItems
 
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintPickList_PrintPage
 
         End Sub
 
@@ -1084,6 +1092,7 @@ Namespace Model.Domain
             pReferance = referance
             AddHandler Printer.PrintPage, AddressOf PrintQuote_PrintPage
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintQuote_PrintPage
         End Sub
 
         ''' <summary>
@@ -1146,6 +1155,7 @@ Namespace Model.Domain
             AddHandler Printer.PrintPage, AddressOf PrintSale_PrintPage
             oSale = pSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSale_PrintPage
         End Sub
 
         ''' <summary>
@@ -1156,12 +1166,14 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleEDCCopy_PrintPage
         End Sub
 
         Public Sub PrintSaleLayaway(ByVal pSale As Sale) Implements IPrinter.PrintSaleLayaway
             AddHandler Printer.PrintPage, AddressOf PrintSaleLayaway_PrintPage
             oSale = pSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleLayaway_PrintPage
         End Sub
 
         Public Sub PrintSaleLayawaySig(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleLayawaySig
@@ -1169,6 +1181,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleLayawaySig_PrintPage
         End Sub
 
         Public Sub PrintSaleOnAccountCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleOnAccountCopy
@@ -1176,6 +1189,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleOnAccountCopy_PrintPage
         End Sub
 
         Public Sub PrintSaleReturnCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleReturnCopy
@@ -1183,6 +1197,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleReturnCopy_PrintPage
         End Sub
 
         Public Sub PrintSaleTaxExcemptCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleTaxExcemptCopy
@@ -1190,6 +1205,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleTaxExcemptCopy_PrintPage
         End Sub
 
         Private Sub PrintSaleEDCCopy_PrintPage(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
@@ -2601,6 +2617,7 @@ Exit_If:
             AddHandler Printer.PrintPage, AddressOf PrintSale_PrintWorkOrder
             oSale = Sale.CurrentSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSale_PrintWorkOrder
         End Sub
 
         ''' <summary>
@@ -2754,6 +2771,7 @@ Exit_If:
             AddHandler Printer.PrintPage, AddressOf PrintGiftRec_PrintPage
             oSale = pSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintGiftRec_PrintPage
         End Sub
 
         Private Sub PrintGiftRec_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
