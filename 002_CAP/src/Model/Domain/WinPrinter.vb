@@ -57,6 +57,7 @@ Namespace Model.Domain
         Sub New(ByRef ConfigPrinter As CAP.Configuration.Printer)
             ' A new PrintDocument targets the system default printer.
             Printer = New Drawing.Printing.PrintDocument
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler Printer.PrintPage, AddressOf MonoPageUnits
             Dim GlobalStyle As StyleSheet = StyleSheet.getInstance()
             pFont = New CAP.DomainModel.Font
             pFont.Color = GlobalStyle.Main.cFont.Color
@@ -71,6 +72,19 @@ Namespace Model.Domain
             pFont.Size = 9
             pFont.Type = GlobalStyle.Main.cFont.Type
             oFont = SetFont(pFont)
+        End Sub
+
+        ''' <summary>
+        ''' Under Mono, libgdiplus places text on a printer page in points while it draws lines and
+        ''' boxes in the 1/100 inch units these layouts use, so text drawn in a box lands outside
+        ''' the box's clip and is lost. Drawing each printed page in points scaled to 1/100 inch
+        ''' puts both on one grid (fonts come out at 0.72 of their size). Added first, this runs
+        ''' before every job's page handler; a preview draws on a bitmap and is left alone.
+        ''' </summary>
+        Private Sub MonoPageUnits(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
+            If Printer.PrintController.IsPreview Then Return
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            e.Graphics.ScaleTransform(0.72F, 0.72F)
         End Sub
 
 #End Region
