@@ -7,8 +7,8 @@ Public Class OposPrinter
     Private Printer As PosPrinter
     ''' <summary>
     ''' Despite its name, True means line items are printed. The copy methods set it to Not
-    ''' LineItem, and it keeps that value for later calls on this instance, including PrintSale and
-    ''' PrintGiftRec, which never set it.
+    ''' LineItem for their own receipt; Close sets it back to True, so PrintSale and PrintGiftRec,
+    ''' which never set it, always print their lines.
     ''' </summary>
     Private Property reprintNoLineItems As Boolean = True
     ''' <summary>
@@ -457,42 +457,43 @@ Public Class OposPrinter
 
         Dim sheet As StyleSheet = StyleSheet.getInstance()
 
+        ' String.Replace returns the changed text, so each branch keeps it in line.
         If line.Contains("Sales Summary") Then
-            line.Replace("Sales Summary", sheet.PrinterOutput.SalesSummary)
+            line = line.Replace("Sales Summary", sheet.PrinterOutput.SalesSummary)
         ElseIf line.Contains("Gross Sales Non-Taxed") Then
-            line.Replace("Gross Sales Non-Taxed", sheet.PrinterOutput.GrossSalesNonTaxed)
+            line = line.Replace("Gross Sales Non-Taxed", sheet.PrinterOutput.GrossSalesNonTaxed)
         ElseIf line.Contains("Less Dollar Disc") Then
-            line.Replace("Less Dollar Disc", sheet.PrinterOutput.LessDollarDisc)
+            line = line.Replace("Less Dollar Disc", sheet.PrinterOutput.LessDollarDisc)
         ElseIf line.Contains("Less Returned") Then
-            line.Replace("Less Returned", sheet.PrinterOutput.LessReturned)
+            line = line.Replace("Less Returned", sheet.PrinterOutput.LessReturned)
         ElseIf line.Contains("Total Non-Taxed") Then
-            line.Replace("Total Non-Taxed", sheet.PrinterOutput.TotalNonTaxed)
+            line = line.Replace("Total Non-Taxed", sheet.PrinterOutput.TotalNonTaxed)
         ElseIf line.Contains("Gross Sales Taxed") Then
-            line.Replace("Gross Sales Taxed", sheet.PrinterOutput.GrossSalesTaxed)
+            line = line.Replace("Gross Sales Taxed", sheet.PrinterOutput.GrossSalesTaxed)
         ElseIf line.Contains("Total Taxed") Then
-            line.Replace("Total Taxed", sheet.PrinterOutput.TotalTaxed)
+            line = line.Replace("Total Taxed", sheet.PrinterOutput.TotalTaxed)
         ElseIf line.Contains("Total Sales") Then
-            line.Replace("Total Sales", sheet.PrinterOutput.TotalSales)
+            line = line.Replace("Total Sales", sheet.PrinterOutput.TotalSales)
         ElseIf line.Contains("Sales Tax Collected") Then
-            line.Replace("Sales Tax Collected", sheet.PrinterOutput.SalesTaxCollected)
+            line = line.Replace("Sales Tax Collected", sheet.PrinterOutput.SalesTaxCollected)
         ElseIf line.Contains("Total Sales Tax") Then
-            line.Replace("Total Sales Tax", sheet.PrinterOutput.TotalSalesTax)
+            line = line.Replace("Total Sales Tax", sheet.PrinterOutput.TotalSalesTax)
         ElseIf line.Contains("Total Income") Then
-            line.Replace("Total Income", sheet.PrinterOutput.TotalIncome)
+            line = line.Replace("Total Income", sheet.PrinterOutput.TotalIncome)
         ElseIf line.Contains("Sales on Account") Then
-            line.Replace("Sales on Account", sheet.PrinterOutput.SalesOnAccount)
+            line = line.Replace("Sales on Account", sheet.PrinterOutput.SalesOnAccount)
         ElseIf line.Contains("Balance on Account") Then
-            line.Replace("Balance on Account", sheet.PrinterOutput.BalanceOnAccount)
+            line = line.Replace("Balance on Account", sheet.PrinterOutput.BalanceOnAccount)
         ElseIf line.Contains("Paid Out") Then
-            line.Replace("Paid Out", sheet.PrinterOutput.PaidOut)
+            line = line.Replace("Paid Out", sheet.PrinterOutput.PaidOut)
         ElseIf line.Contains("Received on Account") Then
-            line.Replace("Received on Account", sheet.PrinterOutput.ReceivedOnAccount)
+            line = line.Replace("Received on Account", sheet.PrinterOutput.ReceivedOnAccount)
         ElseIf line.Contains("Received on Layaway") Then
-            line.Replace("Received on Layaway", sheet.PrinterOutput.ReceivedOnLayaway)
+            line = line.Replace("Received on Layaway", sheet.PrinterOutput.ReceivedOnLayaway)
         ElseIf line.Contains("Layaways Redeemed or Cancelled") Then
-            line.Replace("Layaways Redeemed or Cancelled", sheet.PrinterOutput.LayawaysRedeemedOrCancelled)
+            line = line.Replace("Layaways Redeemed or Cancelled", sheet.PrinterOutput.LayawaysRedeemedOrCancelled)
         ElseIf line.Contains("Total (in Drawer)") Then
-            line.Replace("Total (in Drawer)", sheet.PrinterOutput.TotalInDrawer)
+            line = line.Replace("Total (in Drawer)", sheet.PrinterOutput.TotalInDrawer)
 
         End If
         Return line
@@ -719,6 +720,8 @@ Public Class OposPrinter
         Printer.DeviceEnabled = False
         Printer.Release()
         Printer.Close()
+        ' A copy printed without its lines must not leave the next receipt without them.
+        reprintNoLineItems = True
     End Sub
 
     Public Sub CompanyPrint()
@@ -807,9 +810,7 @@ Public Class OposPrinter
         If pSale.Status = "V" Then
             printLn = Chr(27) + "|cA" + Chr(27) + "|bC" + Chr(27) + "|2C" + "*** VOID ***" + vbCrLf + vbCrLf
             Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
-            ' A voided sale always prints its line items. The flag stays True after this call, so
-            ' later receipts from this instance also print items until a copy method sets it
-            ' again.
+            ' A voided sale always prints its line items.
             reprintNoLineItems = True
         End If
 
