@@ -28,6 +28,8 @@ Partial Public Class StyleSheet
             pSubTotal = XMLClass.PrinterOutput.SubTotal
             pTax = XMLClass.PrinterOutput.Tax
             pTotal = XMLClass.PrinterOutput.Total
+            ' The change-due label a receipt prints beside the change.
+            pChangeDue = XMLClass.PrinterOutput.ChangeDue
             pYouSaved = XMLClass.PrinterOutput.YouSaved
             pSignature = XMLClass.PrinterOutput.Signature
             pPickList = XMLClass.PrinterOutput.PickList
