@@ -581,8 +581,7 @@ Getvalue_Init_done:
             PrinterType = GetSetting("CAP Settings", "PRINTER" & index, "PrinterType", "")
 
 
-            ' PrinterOn is Shared, so constructing any Printer sets it for the whole class.
-            PrinterOn = True
+            ' PrinterOn is Shared: PrinterContainer sets it, True only when one of its printers is on.
         End Sub
 
 
