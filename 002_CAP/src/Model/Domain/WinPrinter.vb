@@ -17,6 +17,10 @@ Namespace Model.Domain
 
 #Region "Fields"
 
+        ''' <summary>
+        ''' One PrintDocument serves every job. Each job adds its page handler, prints, and removes
+        ''' the handler again, so the next job draws only its own pages.
+        ''' </summary>
         Private Printer As Drawing.Printing.PrintDocument
         Private pFont As CAP.DomainModel.Font
         ''' <summary>
@@ -53,6 +57,7 @@ Namespace Model.Domain
         Sub New(ByRef ConfigPrinter As CAP.Configuration.Printer)
             ' A new PrintDocument targets the system default printer.
             Printer = New Drawing.Printing.PrintDocument
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler Printer.PrintPage, AddressOf MonoPageUnits
             Dim GlobalStyle As StyleSheet = StyleSheet.getInstance()
             pFont = New CAP.DomainModel.Font
             pFont.Color = GlobalStyle.Main.cFont.Color
@@ -67,6 +72,19 @@ Namespace Model.Domain
             pFont.Size = 9
             pFont.Type = GlobalStyle.Main.cFont.Type
             oFont = SetFont(pFont)
+        End Sub
+
+        ''' <summary>
+        ''' Under Mono, libgdiplus places text on a printer page in points while it draws lines and
+        ''' boxes in the 1/100 inch units these layouts use, so text drawn in a box lands outside
+        ''' the box's clip and is lost. Drawing each printed page in points scaled to 1/100 inch
+        ''' puts both on one grid (fonts come out at 0.72 of their size). Added first, this runs
+        ''' before every job's page handler; a preview draws on a bitmap and is left alone.
+        ''' </summary>
+        Private Sub MonoPageUnits(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
+            If Printer.PrintController.IsPreview Then Return
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            e.Graphics.ScaleTransform(0.72F, 0.72F)
         End Sub
 
 #End Region
@@ -102,6 +120,7 @@ Namespace Model.Domain
             Dim pPrintPreview As New PrintPreviewDialog
             pPrintPreview.Document = Printer
             pPrintPreview.ShowDialog()
+            RemoveHandler Printer.PrintPage, AddressOf PrintGrid_PrintPage
         End Sub
 
         Private Sub PrintGrid_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
@@ -744,6 +763,7 @@ Namespace Model.Domain
             AddHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
             pIDrawer = IDrawer
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
         End Sub
 
         'Print Drawer Report
@@ -878,6 +898,7 @@ Namespace Model.Domain
             AddHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
             pIDrawer = IDrawer
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintCashDrawerReport_PrintPage
         End Sub
 #End Region
 
@@ -907,6 +928,7 @@ Namespace Model.Domain
             lstLineItems = pSale.getModelLineItems
 
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintPickList_PrintPage
 
         End Sub
 
@@ -1084,6 +1106,7 @@ Namespace Model.Domain
             pReferance = referance
             AddHandler Printer.PrintPage, AddressOf PrintQuote_PrintPage
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintQuote_PrintPage
         End Sub
 
         ''' <summary>
@@ -1146,6 +1169,7 @@ Namespace Model.Domain
             AddHandler Printer.PrintPage, AddressOf PrintSale_PrintPage
             oSale = pSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSale_PrintPage
         End Sub
 
         ''' <summary>
@@ -1156,12 +1180,14 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleEDCCopy_PrintPage
         End Sub
 
         Public Sub PrintSaleLayaway(ByVal pSale As Sale) Implements IPrinter.PrintSaleLayaway
             AddHandler Printer.PrintPage, AddressOf PrintSaleLayaway_PrintPage
             oSale = pSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleLayaway_PrintPage
         End Sub
 
         Public Sub PrintSaleLayawaySig(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleLayawaySig
@@ -1169,6 +1195,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleLayawaySig_PrintPage
         End Sub
 
         Public Sub PrintSaleOnAccountCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleOnAccountCopy
@@ -1176,6 +1203,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleOnAccountCopy_PrintPage
         End Sub
 
         Public Sub PrintSaleReturnCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleReturnCopy
@@ -1183,6 +1211,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleReturnCopy_PrintPage
         End Sub
 
         Public Sub PrintSaleTaxExcemptCopy(ByVal pSale As Sale, ByVal LineItem As Boolean) Implements IPrinter.PrintSaleTaxExcemptCopy
@@ -1190,6 +1219,7 @@ Namespace Model.Domain
             oSale = pSale
             SigLineItem = LineItem
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSaleTaxExcemptCopy_PrintPage
         End Sub
 
         Private Sub PrintSaleEDCCopy_PrintPage(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
@@ -2601,6 +2631,7 @@ Exit_If:
             AddHandler Printer.PrintPage, AddressOf PrintSale_PrintWorkOrder
             oSale = Sale.CurrentSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintSale_PrintWorkOrder
         End Sub
 
         ''' <summary>
@@ -2754,6 +2785,7 @@ Exit_If:
             AddHandler Printer.PrintPage, AddressOf PrintGiftRec_PrintPage
             oSale = pSale
             Printer.Print()
+            RemoveHandler Printer.PrintPage, AddressOf PrintGiftRec_PrintPage
         End Sub
 
         Private Sub PrintGiftRec_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
