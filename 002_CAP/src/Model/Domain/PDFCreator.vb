@@ -39,8 +39,28 @@ Namespace Model.Domain
 
         Private Shared Property PageNum As Int32 = 1
 
+        ''' <summary>
+        ''' The document being built. It is made new on page 1 only, so each page rebuild adds its
+        ''' page to the same document, which is saved once every line has fit.
+        ''' </summary>
+        Private Shared Property pdf As PdfDocument
+
+        ''' <summary>
+        ''' PDFsharp 6's core build finds no fonts until told where: Windows fonts under Windows,
+        ''' elsewhere the machine's fonts through MachineFontResolver.
+        ''' </summary>
+        Shared Sub New()
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                PdfSharp.Fonts.GlobalFontSettings.FontResolver = New MachineFontResolver()
+            Else
+                PdfSharp.Fonts.GlobalFontSettings.UseWindowsFontsUnderWindows = True
+            End If
+        End Sub
+
         Public Shared Sub CreateQuotePDF(referance As String)
-            Dim pdf As New PdfDocument
+            ' (A local document here lost the earlier pages: each rebuild saved its own page and
+            ' the outer call then saved page 1 over it.)
+            If PageNum = 1 Then pdf = New PdfDocument
 
             'Move the passed on item to the class
             pReferance = referance
@@ -115,19 +135,21 @@ Namespace Model.Domain
                 ' page 1 with no lines skipped.
                 TempNum = 0
                 PageNum = 1
+
+                'save Document.
+
+                Filename = Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\" & referance & ".pdf"
+                pdf.Save(Filename)
             End If
-
-            'save Document.
-
-            Filename = Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\" & referance & ".pdf"
-            pdf.Save(Filename)
         End Sub
 
         Public Shared Sub CreateInvoicePDF(referance As String)
 
             'This area deals with the pdf functions of the software
 
-            Dim pdf As New PdfDocument
+            ' (A local document here lost the earlier pages: each rebuild saved its own page and
+            ' the outer call then saved page 1 over it.)
+            If PageNum = 1 Then pdf = New PdfDocument
 
             'Move the passed on item to the class
             pReferance = referance
@@ -146,7 +168,8 @@ Namespace Model.Domain
 
             'Print out the Document Type Be it an Invoice/Quote/Sale
 
-            DocumentType(StyleSheet.getInstance.PrinterOutput.Quote)
+            ' The invoice is titled with the Invoice label (it was drawn with the Quote label).
+            DocumentType(StyleSheet.getInstance.PrinterOutput.Invoice)
 
             'Print out the Store and Station Numbers
 
@@ -189,20 +212,20 @@ Namespace Model.Domain
             Total()
 
             ' This uses the same paging rule as the quote: on overflow PageNum advances and
-            ' CreateQuotePDF rebuilds using the shared TempNum.
+            ' CreateInvoicePDF rebuilds using the shared TempNum (it rebuilt as a quote before).
             If MorePages Then
                 PageNum += 1
-                CreateQuotePDF(pReferance)
+                CreateInvoicePDF(pReferance)
             Else
                 ' These are reset only once every line has fit, so the next document starts clean.
                 TempNum = 0
                 PageNum = 1
+
+                'save Document.
+
+                Filename = Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\" & referance & ".pdf"
+                pdf.Save(Filename)
             End If
-
-            'save Document.
-
-            Filename = Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\" & referance & ".pdf"
-            pdf.Save(Filename)
         End Sub
 
         ''' <summary>
@@ -243,7 +266,8 @@ Namespace Model.Domain
             For Each tax In currsale.lstTaxes
                 If tax.Amount > 0 Then
                     labels &= ssheet.PrinterOutput.Tax & " " & tax.Rate & vbCrLf
-                    amounts &= tax.Amount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance.Main.currencyCode)) & vbCrLf
+                    ' Taxs is the tax charged; Amount, which was drawn here, is the taxed basis.
+                    amounts &= tax.Taxs.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance.Main.currencyCode)) & vbCrLf
 
                     gfx.DrawString(labels, oFont, XBrushes.Black, rectLabel, XStringFormats.TopLeft)
                     gfx.DrawString(amounts, oFont, XBrushes.Black, rectAmount, XStringFormats.TopLeft)
