@@ -103,6 +103,7 @@ Public Class PrintTests
         Assert.Matches("1\s+7701\.1\s+Blue teapot\s+\$12\.50\s+\$12\.50", receipt)
         Assert.Matches("1\s+7701\.2\s+Green mug\s+\$4\.00\s+\$4\.00", receipt)
         Assert.Matches("Subtotal\s+\$16\.50", receipt)
+        Assert.Matches("Tax 8\s+\$1\.32", receipt)
         Assert.Matches("Total\s+\$17\.82", receipt)
         Assert.Matches("Cash\s+\$20\.00", receipt)
 

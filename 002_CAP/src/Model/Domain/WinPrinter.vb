@@ -1730,7 +1730,7 @@ Namespace Model.Domain
                 ' Taxes with a zero or negative amount are left out of both columns.
                 If item.Amount > 0 Then
                     iTotals += iStyleSheet.PrinterOutput.Tax + " " & item.Rate & vbNewLine
-                    iValues += item.Amount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + vbNewLine
+                    iValues += item.Taxs.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + vbNewLine
                 End If
             Next
             iTotals += iStyleSheet.PrinterOutput.Total + vbNewLine + vbNewLine
@@ -1810,7 +1810,7 @@ Namespace Model.Domain
             For Each item As Tax In oSale.lstTaxes
                 If item.Amount > 0 Then
                     iTotals += iStyleSheet.PrinterOutput.Tax + " " & item.Rate & vbNewLine
-                    iValues += item.Amount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + vbNewLine
+                    iValues += item.Taxs.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + vbNewLine
                 End If
             Next
             iTotals += iStyleSheet.PrinterOutput.Total + vbNewLine
@@ -1877,7 +1877,7 @@ Namespace Model.Domain
             For Each item As Tax In oSale.lstTaxes
                 If item.Amount > 0 Then
                     iTotals += iStyleSheet.PrinterOutput.Tax + " " & item.Rate & vbNewLine
-                    iValues += item.Amount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + vbNewLine
+                    iValues += item.Taxs.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + vbNewLine
                 End If
             Next
             iTotals += iStyleSheet.PrinterOutput.Total + vbNewLine
