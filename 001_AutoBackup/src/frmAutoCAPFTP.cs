@@ -71,7 +71,7 @@ namespace AutoBackup
                 // IFTPSettings type.
                 oFTPSettings = (MockFTPSettings)ftpSettings;
 
-                var oBackupController = new AutoBackupController.BackupFiles(oBackupSettings, oFTPSettings, true);
+                var oBackupController = new AutoBackupController.BackupFiles(oBackupSettings, oFTPSettings, ftpOption);
 
                 
 
