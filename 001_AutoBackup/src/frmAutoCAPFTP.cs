@@ -20,6 +20,7 @@ namespace AutoBackup
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining | System.Runtime.CompilerServices.MethodImplOptions.NoOptimization)]
         private void CloseToolStripMenuItem_Click(object sender, EventArgs e)
         {
+            niCAPBackup.Visible = false;
             ProjectData.EndApp();
         }
 
@@ -30,6 +31,7 @@ namespace AutoBackup
             this.tmrAutoDailyReport.Stop();
 
             var frmConfig = new frmConfiguration();
+            frmConfig.ShowDialog();
 
             this.tmrAutoDailyReport.Start();
         }
@@ -69,7 +71,7 @@ namespace AutoBackup
                 // IFTPSettings type.
                 oFTPSettings = (MockFTPSettings)ftpSettings;
 
-                var oBackupController = new AutoBackupController.BackupFiles(oBackupSettings, oFTPSettings, true);
+                var oBackupController = new AutoBackupController.BackupFiles(oBackupSettings, oFTPSettings, ftpOption);
 
                 
 
