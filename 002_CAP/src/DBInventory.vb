@@ -27,6 +27,8 @@ Public Class DBInventory : Inherits DBTable
     End Function
 
     Public Shared Function sSLUnpack(ByVal psSL As String) As String
+        ' Special line codes (~DISCNT, ~NONSTK, ...) have no check digit: they come back as written.
+        If Trim(psSL).StartsWith("~") Then Return Trim(psSL)
         Dim sSL = psSL
         If Len(sSL) < 8 Then
             sSL = sSL & " "

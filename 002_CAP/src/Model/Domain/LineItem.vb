@@ -516,11 +516,10 @@ Public Class LineItem
                     tLineItem.Taxed = False
                 End If
 
-                .DiscountPercent = tDBSale.DiscountP
-                ' The discount setters rewrite SalePrice, so ListPrice and mSalePrice are assigned
-                ' again below and LineTotal and LineTax after them, leaving the stored values in
-                ' place.
-                .DiscountAmount = tDBSale.DiscountD
+                ' The stored discount is kept as it is: the DiscountAmount setter would divide by a
+                ' ListPrice of 0 on discount and coupon lines and save -Infinity.
+                .mDiscountPercent = tDBSale.DiscountP
+                .mDiscountAmount = tDBSale.DiscountD
                 .DiscountType = tDBSale.DiscountType
                 .Description = tDBSale.Description
                 .TaxRate = tDBSale.TaxRate
@@ -529,6 +528,8 @@ Public Class LineItem
                 .Exception = tDBSale.Exception
                 .Reference = tDBSale.Reference
                 .SL = tDBSale.SL
+                ' LineNum counts from 0 in a sale; Save stores it from 1.
+                .LineNum = tDBSale.LineNum - 1
                 .LineTotal = tDBSale.LineTotal
                 .ListPrice = tDBSale.InvtPrice
                 .mSalePrice = tDBSale.ItemPrice
@@ -738,15 +739,15 @@ Public Class LineItem
     End Function
     Public Sub Void(piSalesID As Int32, psInvoice As String)
         Status = "V"
-        ' Void and UnVoid pass opposite signs of Order, so one undoes the other's stock change;
-        ' neither checks InventoryUID as Save does.
-        Model.Domain.Item.Save(InventoryUID, (-1 * Order))
-        Save2(piSalesID, psInvoice, LineNum, False)
+        ' Void and UnVoid put back and take again the line's quantity, for real items only as Save
+        ' does; the row is the one Save wrote, numbered from 1.
+        If InventoryUID > 10 Then Model.Domain.Item.Save(InventoryUID, (-1 * mQty))
+        Save2(piSalesID, psInvoice, LineNum + 1, False)
     End Sub
     Public Sub UnVoid(piSalesID As Int32, psInvoice As String)
         Status = " "
-        Model.Domain.Item.Save(InventoryUID, Order)
-        Save2(piSalesID, psInvoice, LineNum, False)
+        If InventoryUID > 10 Then Model.Domain.Item.Save(InventoryUID, mQty)
+        Save2(piSalesID, psInvoice, LineNum + 1, False)
     End Sub
 
 End Class

@@ -258,7 +258,7 @@ Public Class Tax
                 Next
 
                 If Not (oCommon.TaxLineTot = "L" And oCommon.BreakPoint > 0 And Math.Abs(oItem.SalePrice) > oCommon.BreakPoint) Then
-                    oItem.LineTax = CDec(Math.Round(CType(oItem.SalePrice * nTaxRate / 100, Single), 4, MidpointRounding.AwayFromZero))
+                    oItem.LineTax = CDec(Math.Round(CType(oItem.SalePrice * oItem.Qty * nTaxRate / 100, Single), 4, MidpointRounding.AwayFromZero))
                 ElseIf oCommon.BreakPoint > 0 And Math.Abs(oItem.SalePrice) > oCommon.BreakPoint Then
                     oItem.LineTax = CDec(Math.Round(CType((oItem.SalePrice - (oCommon.BreakPoint * oItem.Qty)) * nTaxRate / 100, Single), 4, MidpointRounding.AwayFromZero))
                 End If

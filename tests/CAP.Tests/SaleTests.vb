@@ -1,0 +1,120 @@
+Imports Xunit
+Imports CAP
+Imports CAP.Model.Domain
+
+''' <summary>
+''' Selling through CAP's public calls: ring up, pay, save, recall, return and void. Items SELL-A
+''' (10.00, tax A at 8%) and SELL-B (5.00) are this class's own rows.
+''' </summary>
+Public Class SaleTests
+    Public Sub New()
+        TestEnvironment.Ready()
+        SellData.Ready()
+    End Sub
+
+    ''' <summary>Two SELL-A, one SELL-B and 5.00 off the sale: 20.00 + 1.60 tax, paid with 25.00 cash and saved.</summary>
+    Private Shared Function RingUpAndSave() As Sale
+        Sale.ResetSale()
+        Sale.AddItem("SELL-A", 2)
+        Sale.AddItem("SELL-B")
+        Dim s As Sale = Sale.DiscountSaleByDollarAmount(5)
+        Assert.Equal(20D, s.SubTotal)
+        Assert.Equal(1.6D, s.sTax)
+        Assert.Equal(21.6D, s.Total)
+        s.AddCash(25)
+        Assert.Equal(3.4D, s.ChangeDue)
+        s.Save(False)
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub ASaleIsSavedWithItsLinesLowersStockAndLoadsBack()
+        Dim stockA = SellData.Stock(9101), stockB = SellData.Stock(9102)
+        Dim s = RingUpAndSave()
+        Assert.Empty(Sale.CurrentSale.getModelLineItems)
+
+        Dim head = DBSale.LoadByInvoice(s.Invoice)
+        Assert.Equal(21.6D, head.TotalSale)
+        Assert.Equal(1, head.Tenders(0).Type)
+        Assert.Equal(25D, head.Tenders(0).Amount)
+        Dim lines = DBSaleLine.LoadByID(head.SalesID)
+        Assert.Equal({1, 2, 3}, lines.Select(Function(l) l.LineNum))
+        Assert.Equal({1.6D, 0.4D, -0.4D}, lines.Select(Function(l) l.LineTax))
+        Assert.Equal(stockA - 2, SellData.Stock(9101))
+        Assert.Equal(stockB - 1, SellData.Stock(9102))
+
+        Dim back = Sale.Load(s.Invoice)
+        Assert.Equal({"9100001.0", "9100002.0", "~DISCNT"}, back.getModelLineItems.Select(Function(l) l.SL))
+        Assert.Equal(21.6D, back.Total)
+        Assert.Equal("CASH", back.lstTender(0).PaymentType)
+    End Sub
+
+    <Fact>
+    Public Sub AReturnPaysBackPutsStockBackAndFlagsTheOriginal()
+        Dim s = RingUpAndSave()
+        Dim stockA = SellData.Stock(9101)
+        TransactionHelper.MakeReturn(s.Invoice)
+        Dim r = Sale.CurrentSale
+        Assert.Equal(-21.6D, r.AmountOwed)
+        r.AddCash(r.AmountOwed)
+        r.Save(False)
+
+        Assert.NotEqual(s.Invoice, r.Invoice)
+        Assert.Equal(-21.6D, DBSale.LoadByInvoice(r.Invoice).TotalSale)
+        Assert.Equal(stockA + 2, SellData.Stock(9101))
+        Assert.All(DBSaleLine.LoadByID(s.SalesID), Sub(l) Assert.Equal("SP", Trim(l.Exception)))
+        Assert.Equal(-2D, SellData.SaleException(r.Invoice, "RT").Qty)
+    End Sub
+
+    <Fact>
+    Public Sub VoidingASavedSaleMarksItAndItsLinesAndPutsStockBack()
+        Dim s = RingUpAndSave()
+        Dim stockA = SellData.Stock(9101), stockB = SellData.Stock(9102)
+        Dim items = DBInventory.LoadList(New List(Of DBCondition)).Count
+        Sale.MakeCurrent(Sale.Load(s.Invoice))
+        Sale.CurrentSale.VoidSale(Nothing, Nothing, False)
+        Sale.ResetSale()
+
+        Assert.Equal("V"c, DBSale.LoadByInvoice(s.Invoice).Status)
+        Dim lines = DBSaleLine.LoadByID(s.SalesID)
+        Assert.Equal(3, lines.Count)
+        Assert.All(lines, Sub(l) Assert.Equal("V", Trim(l.Status)))
+        Assert.Equal(stockA + 2, SellData.Stock(9101))
+        Assert.Equal(stockB + 1, SellData.Stock(9102))
+        Assert.Equal(items, DBInventory.LoadList(New List(Of DBCondition)).Count)
+        Assert.Equal(2D, SellData.SaleException(s.Invoice, "VD").Qty)
+    End Sub
+
+    <Fact>
+    Public Sub AnUnknownItemAddsNoLine()
+        Sale.ResetSale()
+        Dim s = Sale.AddItem("SELL-NONE")
+        Assert.Equal("Item Not Found", s.Message)
+        Assert.Empty(s.getModelLineItems)
+    End Sub
+End Class
+
+''' <summary>The rows the selling tests write, once per run, and what they read back.</summary>
+Friend Module SellData
+    Private mDone As Boolean
+
+    Sub Ready()
+        If mDone Then Return
+        mDone = True
+        TestEnvironment.Execute(
+            "INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('SEL.000.001', 'Hardware', 'A');" &
+            "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts) VALUES " &
+            "('91000010', 'SELL-A', 'Hammer', 10, 4, 100, 'A', 'SEL.000.001', 9101, 'Y'), ('91000020', 'SELL-B', 'Nails', 5, 2, 100, 'A', 'SEL.000.001', 9102, 'Y');" &
+            "INSERT INTO UPC1 (SL, UPC, InvUID) VALUES ('91000020', '0091000020', 9102);")
+        SalesCode.LoginUser("01", "1234")
+    End Sub
+
+    Function Stock(invUID As Integer) As Double
+        Return DBInventory.Load(invUID).QuantityOnHand
+    End Function
+
+    Function SaleException(invoice As String, code As String) As DBSaleExceptions
+        Dim conditions As New List(Of DBCondition) From {New DBCondition("Invoice", "=", invoice, "Where"), New DBCondition("ExCode", "=", code, "And")}
+        Return DBTable.Load(conditions, New DBSaleExceptions, "SaleExceptions")
+    End Function
+End Module
