@@ -173,11 +173,7 @@ Public MustInherit Class DBTable
         Dim query As String = ""
 
         Try
-
-            For Each condition As CAP.DBCondition In lstDBCondition
-                condition.value = FixLine(condition.value)
-            Next
-
+            ' DBCondition.Condition doubles the apostrophes of a value itself.
             Dim dbObject = CAP.Data.DBMgr.getDBConnection.DBConnection
 
             If lDB.bGetQuery(TableName, lstDBCondition, query, "Select") Then
@@ -208,10 +204,6 @@ Public MustInherit Class DBTable
         Dim cmd As OleDbCommand
         Dim reader As OleDbDataReader
         Dim query As String = ""
-
-        For Each condition As CAP.DBCondition In lstDBCondition
-            condition.value = FixLine(condition.value)
-        Next
 
         Dim dbObject = CAP.Data.DBMgr.getDBConnection.DBConnection
 

@@ -4,7 +4,7 @@ Imports CAP.Model.Domain
 
 ''' <summary>
 ''' Selling through CAP's public calls: ring up, pay, save, recall, return and void. Items SELL-A
-''' (10.00, tax A at 8%) and SELL-B (5.00) are this class's own rows.
+''' (10.00, tax A at 8%) and SELL-B (5.00) are this area's own rows (SellData).
 ''' </summary>
 Public Class SaleTests
     Public Sub New()
@@ -56,11 +56,13 @@ Public Class SaleTests
         TransactionHelper.MakeReturn(s.Invoice)
         Dim r = Sale.CurrentSale
         Assert.Equal(-21.6D, r.AmountOwed)
-        r.AddCash(r.AmountOwed)
+        r.AddTender(New Cash(r.AmountOwed))
         r.Save(False)
 
         Assert.NotEqual(s.Invoice, r.Invoice)
-        Assert.Equal(-21.6D, DBSale.LoadByInvoice(r.Invoice).TotalSale)
+        Dim head = DBSale.LoadByInvoice(r.Invoice)
+        Assert.Equal(-21.6D, head.TotalSale)
+        Assert.Equal(1, head.Tenders(0).Type)
         Assert.Equal(stockA + 2, SellData.Stock(9101))
         Assert.All(DBSaleLine.LoadByID(s.SalesID), Sub(l) Assert.Equal("SP", Trim(l.Exception)))
         Assert.Equal(-2D, SellData.SaleException(r.Invoice, "RT").Qty)
@@ -86,6 +88,32 @@ Public Class SaleTests
     End Sub
 
     <Fact>
+    Public Sub DepartmentLinesCouponsDiscountsAndLineChangesKeepTheTotalsRight()
+        Sale.ResetSale()
+        Sale.AddItem("SELL-A")
+        Dim dept As New LineItem("SEL.000.001", 7.5D, 3D, "Hardware", "A"c)
+        Sale.AddStoreCoupon(1)
+        Assert.Equal(14.75D, Sale.DiscountSaleByPercent(10).SubTotal)
+        Sale.ChangeLineItemQuantity(0, 3)
+        Dim s = Sale.VoidLine(1)
+        Assert.Equal({"9100001.0", "~SCOUPN"}, s.getModelLineItems.Select(Function(l) l.SL))
+        Assert.Equal(26D, s.SubTotal)
+        Assert.Equal(28.08D, s.Total)
+        Sale.ResetSale()
+    End Sub
+
+    <Fact>
+    Public Sub AnImportFileRingsUpItsKnownItems()
+        Dim file = IO.Path.Combine(TestEnvironment.Root, "sell-import.csv")
+        IO.File.WriteAllText(file, "SELL-A,2" & vbLf & "SELL-NONE,1" & vbLf & "SELL-B" & vbLf)
+        Sale.ResetSale()
+        Dim import As New SaleImport(file)
+        Assert.Equal({2D, 1D}, Sale.CurrentSale.getModelLineItems.Select(Function(l) l.Qty))
+        Assert.Equal(27D, Sale.CurrentSale.Total)
+        Sale.ResetSale()
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownItemAddsNoLine()
         Sale.ResetSale()
         Dim s = Sale.AddItem("SELL-NONE")
@@ -105,7 +133,12 @@ Friend Module SellData
             "INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('SEL.000.001', 'Hardware', 'A');" &
             "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts) VALUES " &
             "('91000010', 'SELL-A', 'Hammer', 10, 4, 100, 'A', 'SEL.000.001', 9101, 'Y'), ('91000020', 'SELL-B', 'Nails', 5, 2, 100, 'A', 'SEL.000.001', 9102, 'Y');" &
-            "INSERT INTO UPC1 (SL, UPC, InvUID) VALUES ('91000020', '0091000020', 9102);")
+            "INSERT INTO UPC1 (SL, UPC, InvUID) VALUES ('91000020', '0091000020', 9102);" &
+            "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts) VALUES " &
+            "('91000030', 'SELL-C', 'Saw', 20, 8, 100, 'A', 'PRM.000.001', 9103, 'Y'), ('91000050', 'SELL-O''K', 'Okra', 1, 0, 100, 'A', 'SEL.000.001', 9105, 'Y');" &
+            "INSERT INTO PromoPrices (Dept, Store, SL, StartDate, EndDate, PriceChange, ChangeType, GroupID, InvUID) VALUES ('PRM.000.001', 1, '91000030', '2000-01-01', '2099-12-31', 2, 1, 0, 9103);" &
+            "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, PRICELEVEL) VALUES (9100, 'SELLPL', 'Level One Co', 'Levy', '1'), (9101, 'SELLNP', 'Plain Co', 'Plain', '');" &
+            "INSERT INTO PriceLevel (SL, ""Level"", Amount, Method) VALUES ('91000010', '1', 10, 3), ('91000020', '1', 10, 3);")
         SalesCode.LoginUser("01", "1234")
     End Sub
 

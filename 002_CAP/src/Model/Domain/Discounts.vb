@@ -97,7 +97,7 @@ Namespace Model.Domain
         Public Sub LineItemDiscounts(ByRef pItem As Item, ByRef DiscountAmount As Decimal, ByRef DiscountType As Integer, ByVal ListPrice As Decimal, ByRef LineTotal As Decimal)
             Dim lblnClientHasPriceLevel As Boolean
             If pClient IsNot Nothing Then
-                lblnClientHasPriceLevel = If(pClient.PriceLevel <> "", True, False)
+                lblnClientHasPriceLevel = If(Trim(pClient.PriceLevel) <> "", True, False)
             Else
                 lblnClientHasPriceLevel = False
             End If

@@ -93,9 +93,8 @@ Public Class Sale
                         lstLineItems(NDX).DiscountAmount = 0
                         lstLineItems(NDX).DiscountType = 0
                         LDiscounts.LineItemDiscounts(New Item(lstLineItems(NDX).InventoryUID), lstLineItems(NDX).DiscountAmount, lstLineItems(NDX).DiscountType, lstLineItems(NDX).ListPrice, lstLineItems(NDX).LineTotal) '//do single item discounts
-                        LDiscounts.SaleDiscounts(lstLineItems(NDX).SL, lstLineItems(NDX).Item.PriceFactor, Message, -1)
+                        LDiscounts.SaleDiscounts(lstLineItems(NDX).SL, lstLineItems(NDX).PriceFactor, Message, -1)
                         UpdatePrices()
-                        LineNdx += 1
                     Next
 
                 End If
@@ -637,10 +636,11 @@ printSale:
         Dim pSale As Sale = CurrentSale()
 
         For Each pLI In pSale.lstLineItems
-            If pLI.AllowDiscounts <> "N" And pLI.SL <> "~DISCNT" Then
+            If pLI.AllowDiscounts <> "N" And pLI.SL <> "~DISCNT" And pLI.SL <> "~SCOUPN" And pLI.SL <> "~VCOUPN" Then
                 pLI.Exception = "SD"
                 ' The sale-level percent is applied line by line. Lines marked "N" for discounts
-                ' and the ~DISCNT line are skipped.
+                ' and the discount and coupon lines (a percent of their list price 0 would wipe
+                ' them out) are skipped.
                 pLI.DiscountPercentAmount(pdDiscountPercent)
                 Exceptions.SaleDisc(pLI)
             End If

@@ -108,6 +108,7 @@ Public Class Cash : Inherits Tender
         Me.Amount = pCashAmount
         Me.Reference = ""
         Me.PaymentType = CAP.Configuration.TenderType.Instance(1)
+        Me.TenderType = 1
     End Sub
 End Class
 

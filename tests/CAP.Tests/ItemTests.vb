@@ -1,0 +1,56 @@
+Imports Xunit
+Imports CAP
+Imports CAP.Model.Domain
+
+''' <summary>
+''' Looking items up and pricing them: the store looks an entry up by item ID, SL, then barcode
+''' (OrderOfLookup 'I'); promotions, and price levels for a customer that has one.
+''' </summary>
+Public Class ItemTests
+    Public Sub New()
+        TestEnvironment.Ready()
+        SellData.Ready()
+    End Sub
+
+    <Fact>
+    Public Sub AnItemIsFoundByItsIdSlBarcodeAndRecordNumber()
+        Assert.Equal("Hammer", New Item("SELL-A").Description)
+        Assert.Equal("Nails", New Item("9100002.0").Description)
+        Assert.Equal("Nails", New Item("0091000020").Description)
+        Assert.Equal("9100001.0", New Item(9101).SL)
+        Assert.Equal(9102, Item.GetItemViaSL("9100002.0").InvUID)
+        Assert.Equal("Okra", New Item("SELL-O'K").Description)
+        Assert.Equal("Item Not Found", New Item("SELL-NONE").Description)
+        Assert.Null(Item.GetItemViaSL("9199999.9"))
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesAnItemBack()
+        Dim it As New Item(9105)
+        it.ListPrice = 1.25D
+        it.Save()
+        Assert.Equal(1.25D, New Item(9105).ListPrice)
+        Assert.Equal("SELL-O'K", Trim(New Item(9105).ItemID))
+    End Sub
+
+    <Fact>
+    Public Sub APromotionHoldsWithOrWithoutACustomerThatHasNoPriceLevel()
+        Assert.Equal(18D, New PromoPrices(20, "91000030", "PRM.000.001", Now).BestPrice)
+        Sale.ResetSale()
+        Assert.Equal(18D, Sale.AddItem("SELL-C").SubTotal)
+        Assert.Equal(18D, Sale.SetCustomerForSale("SELLNP").SubTotal)
+        Sale.ResetSale()
+    End Sub
+
+    <Fact>
+    Public Sub ACustomerWithAPriceLevelRepricesEveryItemLine()
+        Sale.ResetSale()
+        Sale.AddItem("SELL-A")
+        Sale.AddItem("SELL-B")
+        Dim dept As New LineItem("SEL.000.001", 7.5D, 3D, "Hardware", "A"c)
+        Dim s = Sale.SetCustomerForSale("SELLPL")
+        Assert.Equal({9D, 4.5D, 7.5D}, s.getModelLineItems.Select(Function(l) l.SalePrice))
+        Assert.Equal(21D, s.SubTotal)
+        Sale.ResetSale()
+    End Sub
+End Class
