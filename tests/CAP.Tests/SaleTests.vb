@@ -88,6 +88,19 @@ Public Class SaleTests
     End Sub
 
     <Fact>
+    Public Sub ASaveLeftHalfDoneIsMarkedAbandonedWithItsLines()
+        Dim s = RingUpAndSave()
+        Dim heads = DBSale.LoadList(New List(Of DBCondition)).Count
+        ' The progress log a Save stopped among its lines leaves behind.
+        IO.File.WriteAllLines(TestEnvironment.DataPath & "\0191895649", {"Sale at: " & Now, "SimpleSave Start", CStr(s.SalesID - 1), CStr(s.SalesID), "LineItem Start"})
+        Assert.False(Sale.UndoFailedSave())
+        Assert.Equal(heads, DBSale.LoadList(New List(Of DBCondition)).Count)
+        Assert.Equal("L"c, DBSale.LoadList(New List(Of DBCondition) From {New DBCondition("Invoice", "=", s.Invoice, "Where")}).Single().Status)
+        Assert.All(DBSaleLine.LoadByID(s.SalesID), Sub(l) Assert.Equal("L", Trim(l.Status)))
+        Assert.True(Sale.UndoFailedSave())
+    End Sub
+
+    <Fact>
     Public Sub DepartmentLinesCouponsDiscountsAndLineChangesKeepTheTotalsRight()
         Sale.ResetSale()
         Sale.AddItem("SELL-A")

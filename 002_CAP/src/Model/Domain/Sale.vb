@@ -1323,14 +1323,16 @@ printSale:
                     Else
                         oDBSale = DBSale.LoadByID(CInt(oId))
                     End If
-                    ' "L" marks the sale as abandoned.
+                    ' "L" marks the sale as abandoned. Save's flag means a new sale (as SimpleSave
+                    ' passes it): this row is updated, not added again.
                     oDBSale.Status = "L"c ' The general status for an abandoned sale
-                    oDBSale.Save(True)
+                    oDBSale.Save(False)
                 ElseIf oId = "LineItem Start" Then
                     oId = reader.ReadLine()
                     oDBSaleLine = DBSaleLine.LoadByID(oDBSale.SalesID)
                     For Each oneLI In oDBSaleLine
                         oneLI.Status = "L"
+                        oneLI.Save()
                     Next
                 ElseIf oId = "Customer Start" Then
                     ' This relies on the "FrequentBuyerO Start" block appearing earlier in the
