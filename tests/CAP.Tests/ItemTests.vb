@@ -4,7 +4,8 @@ Imports CAP.Model.Domain
 
 ''' <summary>
 ''' Looking items up and pricing them: the store looks an entry up by item ID, SL, then barcode
-''' (OrderOfLookup 'I'); promotions, and price levels for a customer that has one.
+''' (OrderOfLookup 'I'); item notes; promotions, quantity and mix-and-match prices, and price levels
+''' for a customer that has one.
 ''' </summary>
 Public Class ItemTests
     Public Sub New()
@@ -22,6 +23,8 @@ Public Class ItemTests
         Assert.Equal("Okra", New Item("SELL-O'K").Description)
         Assert.Equal("Item Not Found", New Item("SELL-NONE").Description)
         Assert.Null(Item.GetItemViaSL("9199999.9"))
+        Assert.True(New Item("SELL-Q").Notes)
+        Assert.Equal("Sold by the each", Notes.LoadItemNotes(DBInventory.Load(9106)).Text)
     End Sub
 
     <Fact>
@@ -39,6 +42,17 @@ Public Class ItemTests
         Sale.ResetSale()
         Assert.Equal(18D, Sale.AddItem("SELL-C").SubTotal)
         Assert.Equal(18D, Sale.SetCustomerForSale("SELLNP").SubTotal)
+        Sale.ResetSale()
+    End Sub
+
+    <Fact>
+    Public Sub QuantityAndMixAndMatchPricesStartAtTheirLevels()
+        Sale.ResetSale()
+        Assert.Equal(4D, Sale.AddItem("SELL-Q", 2).SubTotal)
+        Assert.Equal(4.5D, Sale.AddItem("SELL-Q").SubTotal)
+        Sale.ResetSale()
+        Assert.Equal(10D, Sale.AddItem("SELL-M1").SubTotal)
+        Assert.Equal(15D, Sale.AddItem("SELL-M2").SubTotal)
         Sale.ResetSale()
     End Sub
 

@@ -151,7 +151,13 @@ Friend Module SellData
             "('91000030', 'SELL-C', 'Saw', 20, 8, 100, 'A', 'PRM.000.001', 9103, 'Y'), ('91000050', 'SELL-O''K', 'Okra', 1, 0, 100, 'A', 'SEL.000.001', 9105, 'Y');" &
             "INSERT INTO PromoPrices (Dept, Store, SL, StartDate, EndDate, PriceChange, ChangeType, GroupID, InvUID) VALUES ('PRM.000.001', 1, '91000030', '2000-01-01', '2099-12-31', 2, 1, 0, 9103);" &
             "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, PRICELEVEL) VALUES (9100, 'SELLPL', 'Level One Co', 'Levy', '1'), (9101, 'SELLNP', 'Plain Co', 'Plain', '');" &
-            "INSERT INTO PriceLevel (SL, ""Level"", Amount, Method) VALUES ('91000010', '1', 10, 3), ('91000020', '1', 10, 3);")
+            "INSERT INTO PriceLevel (SL, ""Level"", Amount, Method) VALUES ('91000010', '1', 10, 3), ('91000020', '1', 10, 3);" &
+            "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts, PriceFactor, Notes) VALUES " &
+            "('91000060', 'SELL-Q', 'Screws', 2, 1, 100, 'A', 'SEL.000.001', 9106, 'Y', ' ', 'Y'), ('91000070', 'SELL-M1', 'Red paint', 10, 5, 100, 'A', 'SEL.000.001', 9107, 'Y', 'M', ''), ('91000080', 'SELL-M2', 'Blue paint', 10, 5, 100, 'A', 'SEL.000.001', 9108, 'Y', 'M', '');" &
+            "INSERT INTO QPrice (SL, Qty, Price, QPType, InvUID) VALUES ('91000060', 3, 1.5, 'U', 9106);" &
+            "INSERT INTO Notes (FILECODE, REFCODE, LINENUM, NoteWIDTH, NoteTEXT) VALUES ('i', '91000060', 1, 80, 'Sold by the each');" &
+            "INSERT INTO MixGroups (MixGroupUID, Label, Code, Built, startdate, enddate) VALUES (9107, 'Paint deal', 'M', 0, '2000-01-01', '2000-01-01');" &
+            "INSERT INTO MixGrpLv (MixGroupLevelUID, MixGroupUID, QtyLevel, DiscountLevel) VALUES (9107, 9107, 2, 25);")
         SalesCode.LoginUser("01", "1234")
     End Sub
 
