@@ -88,8 +88,8 @@ Friend Module Park
     Sub Start()
         If Not mReady Then
             TestEnvironment.Execute("INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('PRK.000.001', 'Park', 'A');" &
-                "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, AllowDiscounts) VALUES ('PARK0001', 'PARK1', 'Park hammer', 10, 4, 50, 'A', 'PRK.000.001', 'Y');" &
-                "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, AllowDiscounts) VALUES ('PARK0002', 'PARK2', 'Park nails', 5, 2, 50, 'A', 'PRK.000.001', 'Y');" &
+                "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, AllowDiscounts, RecordNum) VALUES ('PARK0001', 'PARK1', 'Park hammer', 10, 4, 50, 'A', 'PRK.000.001', 'Y', 92001);" &
+                "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, AllowDiscounts, RecordNum) VALUES ('PARK0002', 'PARK2', 'Park nails', 5, 2, 50, 'A', 'PRK.000.001', 'Y', 92002);" &
                 "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, FIRSTNAME) VALUES (9101, 'PK1', 'Park Works', 'Lane', 'Pat');" &
                 "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, FIRSTNAME) VALUES (9102, 'PK2', 'Park Two', 'Ray', 'Sam');")
             ' The seed's salesperson keeps a plain-text password, which DBSalesCode can't decrypt: this

@@ -18,22 +18,22 @@ Public Class ItemTests
         Assert.Equal("Hammer", New Item("SELL-A").Description)
         Assert.Equal("Nails", New Item("9100002.0").Description)
         Assert.Equal("Nails", New Item("0091000020").Description)
-        Assert.Equal("9100001.0", New Item(9101).SL)
-        Assert.Equal(9102, Item.GetItemViaSL("9100002.0").InvUID)
+        Assert.Equal("9100001.0", New Item(81001).SL)
+        Assert.Equal(81002, Item.GetItemViaSL("9100002.0").InvUID)
         Assert.Equal("Okra", New Item("SELL-O'K").Description)
         Assert.Equal("Item Not Found", New Item("SELL-NONE").Description)
         Assert.Null(Item.GetItemViaSL("9199999.9"))
         Assert.True(New Item("SELL-Q").Notes)
-        Assert.Equal("Sold by the each", Notes.LoadItemNotes(DBInventory.Load(9106)).Text)
+        Assert.Equal("Sold by the each", Notes.LoadItemNotes(DBInventory.Load(81006)).Text)
     End Sub
 
     <Fact>
     Public Sub SaveWritesAnItemBack()
-        Dim it As New Item(9105)
+        Dim it As New Item(81005)
         it.ListPrice = 1.25D
         it.Save()
-        Assert.Equal(1.25D, New Item(9105).ListPrice)
-        Assert.Equal("SELL-O'K", Trim(New Item(9105).ItemID))
+        Assert.Equal(1.25D, New Item(81005).ListPrice)
+        Assert.Equal("SELL-O'K", Trim(New Item(81005).ItemID))
     End Sub
 
     <Fact>

@@ -29,7 +29,7 @@ Public Class SaleTests
 
     <Fact>
     Public Sub ASaleIsSavedWithItsLinesLowersStockAndLoadsBack()
-        Dim stockA = SellData.Stock(9101), stockB = SellData.Stock(9102)
+        Dim stockA = SellData.Stock(81001), stockB = SellData.Stock(81002)
         Dim s = RingUpAndSave()
         Assert.Empty(Sale.CurrentSale.getModelLineItems)
 
@@ -40,8 +40,8 @@ Public Class SaleTests
         Dim lines = DBSaleLine.LoadByID(head.SalesID)
         Assert.Equal({1, 2, 3}, lines.Select(Function(l) l.LineNum))
         Assert.Equal({1.6D, 0.4D, -0.4D}, lines.Select(Function(l) l.LineTax))
-        Assert.Equal(stockA - 2, SellData.Stock(9101))
-        Assert.Equal(stockB - 1, SellData.Stock(9102))
+        Assert.Equal(stockA - 2, SellData.Stock(81001))
+        Assert.Equal(stockB - 1, SellData.Stock(81002))
 
         Dim back = Sale.Load(s.Invoice)
         Assert.Equal({"9100001.0", "9100002.0", "~DISCNT"}, back.getModelLineItems.Select(Function(l) l.SL))
@@ -52,7 +52,7 @@ Public Class SaleTests
     <Fact>
     Public Sub AReturnPaysBackPutsStockBackAndFlagsTheOriginal()
         Dim s = RingUpAndSave()
-        Dim stockA = SellData.Stock(9101)
+        Dim stockA = SellData.Stock(81001)
         TransactionHelper.MakeReturn(s.Invoice)
         Dim r = Sale.CurrentSale
         Assert.Equal(-21.6D, r.AmountOwed)
@@ -63,7 +63,7 @@ Public Class SaleTests
         Dim head = DBSale.LoadByInvoice(r.Invoice)
         Assert.Equal(-21.6D, head.TotalSale)
         Assert.Equal(1, head.Tenders(0).Type)
-        Assert.Equal(stockA + 2, SellData.Stock(9101))
+        Assert.Equal(stockA + 2, SellData.Stock(81001))
         Assert.All(DBSaleLine.LoadByID(s.SalesID), Sub(l) Assert.Equal("SP", Trim(l.Exception)))
         Assert.Equal(-2D, SellData.SaleException(r.Invoice, "RT").Qty)
     End Sub
@@ -71,7 +71,7 @@ Public Class SaleTests
     <Fact>
     Public Sub VoidingASavedSaleMarksItAndItsLinesAndPutsStockBack()
         Dim s = RingUpAndSave()
-        Dim stockA = SellData.Stock(9101), stockB = SellData.Stock(9102)
+        Dim stockA = SellData.Stock(81001), stockB = SellData.Stock(81002)
         Dim items = DBInventory.LoadList(New List(Of DBCondition)).Count
         Sale.MakeCurrent(Sale.Load(s.Invoice))
         Sale.CurrentSale.VoidSale(Nothing, Nothing, False)
@@ -81,8 +81,8 @@ Public Class SaleTests
         Dim lines = DBSaleLine.LoadByID(s.SalesID)
         Assert.Equal(3, lines.Count)
         Assert.All(lines, Sub(l) Assert.Equal("V", Trim(l.Status)))
-        Assert.Equal(stockA + 2, SellData.Stock(9101))
-        Assert.Equal(stockB + 1, SellData.Stock(9102))
+        Assert.Equal(stockA + 2, SellData.Stock(81001))
+        Assert.Equal(stockB + 1, SellData.Stock(81002))
         Assert.Equal(items, DBInventory.LoadList(New List(Of DBCondition)).Count)
         Assert.Equal(2D, SellData.SaleException(s.Invoice, "VD").Qty)
     End Sub
@@ -145,19 +145,19 @@ Friend Module SellData
         TestEnvironment.Execute(
             "INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('SEL.000.001', 'Hardware', 'A');" &
             "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts) VALUES " &
-            "('91000010', 'SELL-A', 'Hammer', 10, 4, 100, 'A', 'SEL.000.001', 9101, 'Y'), ('91000020', 'SELL-B', 'Nails', 5, 2, 100, 'A', 'SEL.000.001', 9102, 'Y');" &
-            "INSERT INTO UPC1 (SL, UPC, InvUID) VALUES ('91000020', '0091000020', 9102);" &
+            "('91000010', 'SELL-A', 'Hammer', 10, 4, 100, 'A', 'SEL.000.001', 81001, 'Y'), ('91000020', 'SELL-B', 'Nails', 5, 2, 100, 'A', 'SEL.000.001', 81002, 'Y');" &
+            "INSERT INTO UPC1 (SL, UPC, InvUID) VALUES ('91000020', '0091000020', 81002);" &
             "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts) VALUES " &
-            "('91000030', 'SELL-C', 'Saw', 20, 8, 100, 'A', 'PRM.000.001', 9103, 'Y'), ('91000050', 'SELL-O''K', 'Okra', 1, 0, 100, 'A', 'SEL.000.001', 9105, 'Y');" &
-            "INSERT INTO PromoPrices (Dept, Store, SL, StartDate, EndDate, PriceChange, ChangeType, GroupID, InvUID) VALUES ('PRM.000.001', 1, '91000030', '2000-01-01', '2099-12-31', 2, 1, 0, 9103);" &
-            "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, PRICELEVEL) VALUES (9100, 'SELLPL', 'Level One Co', 'Levy', '1'), (9101, 'SELLNP', 'Plain Co', 'Plain', '');" &
+            "('91000030', 'SELL-C', 'Saw', 20, 8, 100, 'A', 'PRM.000.001', 81003, 'Y'), ('91000050', 'SELL-O''K', 'Okra', 1, 0, 100, 'A', 'SEL.000.001', 81005, 'Y');" &
+            "INSERT INTO PromoPrices (Dept, Store, SL, StartDate, EndDate, PriceChange, ChangeType, GroupID, InvUID) VALUES ('PRM.000.001', 1, '91000030', '2000-01-01', '2099-12-31', 2, 1, 0, 81003);" &
+            "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, PRICELEVEL) VALUES (8101, 'SELLPL', 'Level One Co', 'Levy', '1'), (8102, 'SELLNP', 'Plain Co', 'Plain', '');" &
             "INSERT INTO PriceLevel (SL, ""Level"", Amount, Method) VALUES ('91000010', '1', 10, 3), ('91000020', '1', 10, 3);" &
             "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts, PriceFactor, Notes) VALUES " &
-            "('91000060', 'SELL-Q', 'Screws', 2, 1, 100, 'A', 'SEL.000.001', 9106, 'Y', ' ', 'Y'), ('91000070', 'SELL-M1', 'Red paint', 10, 5, 100, 'A', 'SEL.000.001', 9107, 'Y', 'M', ''), ('91000080', 'SELL-M2', 'Blue paint', 10, 5, 100, 'A', 'SEL.000.001', 9108, 'Y', 'M', '');" &
-            "INSERT INTO QPrice (SL, Qty, Price, QPType, InvUID) VALUES ('91000060', 3, 1.5, 'U', 9106);" &
+            "('91000060', 'SELL-Q', 'Screws', 2, 1, 100, 'A', 'SEL.000.001', 81006, 'Y', ' ', 'Y'), ('91000070', 'SELL-M1', 'Red paint', 10, 5, 100, 'A', 'SEL.000.001', 81007, 'Y', 'M', ''), ('91000080', 'SELL-M2', 'Blue paint', 10, 5, 100, 'A', 'SEL.000.001', 81008, 'Y', 'M', '');" &
+            "INSERT INTO QPrice (SL, Qty, Price, QPType, InvUID) VALUES ('91000060', 3, 1.5, 'U', 81006);" &
             "INSERT INTO Notes (FILECODE, REFCODE, LINENUM, NoteWIDTH, NoteTEXT) VALUES ('i', '91000060', 1, 80, 'Sold by the each');" &
-            "INSERT INTO MixGroups (MixGroupUID, Label, Code, Built, startdate, enddate) VALUES (9107, 'Paint deal', 'M', 0, '2000-01-01', '2000-01-01');" &
-            "INSERT INTO MixGrpLv (MixGroupLevelUID, MixGroupUID, QtyLevel, DiscountLevel) VALUES (9107, 9107, 2, 25);")
+            "INSERT INTO MixGroups (MixGroupUID, Label, Code, Built, startdate, enddate) VALUES (81007, 'Paint deal', 'M', 0, '2000-01-01', '2000-01-01');" &
+            "INSERT INTO MixGrpLv (MixGroupLevelUID, MixGroupUID, QtyLevel, DiscountLevel) VALUES (81007, 81007, 2, 25);")
         SalesCode.LoginUser("01", "1234")
     End Sub
 

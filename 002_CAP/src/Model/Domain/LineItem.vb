@@ -223,6 +223,8 @@ Public Class LineItem
 
             ' Non-stock lines (department sales, discounts) have no item.
             If Item IsNot Nothing Then TaxCode = Item.TaxCode
+            ' The item's record number, so a sold hold lowers stock and is repriced as its item.
+            If Item IsNot Nothing Then InventoryUID = Item.InvUID
 
             Vendor = .Vendor
 
