@@ -63,4 +63,16 @@ Public Class HotKeyTests
         Assert.Equal("2", key.IDSelect)
         Assert.Equal("3", key.LinkSet)
     End Sub
+    <Fact>
+    Public Sub ATypeOneHotKeyAddsItsItemToTheSale()
+        TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, TaxCode, DeptCode, RecordNum) VALUES ('       1', 'HK1', 'Hot key item', 2.50, 'A', '001.000.001', 9201)")
+        KeyContainer.LoadSpecificHKXMLFile(HotKeysFile)
+        CAP.Model.Domain.Sale.ResetSale()
+        Dim helper As New HotKeyAddItemHelper(0, 0, 0)
+        Dim lines = CAP.Model.Domain.Sale.CurrentSale().getModelLineItems
+        Assert.Equal(1, lines.Count)
+        Assert.Equal("Hot key item", Trim(lines(0).Description))
+        Assert.Equal(2.5D, lines(0).SalePrice)
+        CAP.Model.Domain.Sale.ResetSale()
+    End Sub
 End Class

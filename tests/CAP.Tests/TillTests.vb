@@ -102,7 +102,7 @@ Public Class TillTests
 
     <Fact>
     Public Sub DisplayRowsShowItemsTendersAndInternalUseReasons()
-        TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, DeptCode) VALUES ('   TLROW', 'TLROW', 'Row widget', 1234.5, '01')")
+        TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, DeptCode) VALUES ('   TLROW', 'TLROW', 'Row widget', 1234.5, '001.000.001')")
         Dim row As New Model.Presentation.Item(DBInventory.Load("TLROW"))
         Assert.Equal("$1,234.50", row.Price)
         Assert.Equal("General", Trim(row.DeptDescription))

@@ -8,4 +8,4 @@ INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintRe
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (1, 'Cash', 1, 'N', 'Y', 'Y');
 INSERT INTO TenderTypes (TenderID, Description, TenderType, EDC, Drawer, PrintReceipt) VALUES (2, 'Check', 2, 'N', 'Y', 'Y');
 INSERT INTO SalesCode (SalesCode, StoreNumber, ShortCut, FullName, Password, Permissions, ResetPwdDate) VALUES ('01', 1, 'AB', 'Ann Baker', 'BD20832811ABAB53974C38D2CE88BAD2', 'YYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYYY', '2099-12-31');
-INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('01', 'General', 'A');
+INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('001.000.001', 'General', 'A');
