@@ -171,30 +171,26 @@ Namespace Global.System.Data.OleDb
 
         ' The unique index on exactly these columns, or Nothing for the primary key.
         Private Shared Function UniqueIndex(connection As SqliteConnection, table As String, columns As List(Of String)) As String
-            Dim indexes As New List(Of String)
-            Using command As SqliteCommand = connection.CreateCommand()
-                command.CommandText = "SELECT name FROM pragma_index_list(@table) WHERE [unique] = 1 AND origin <> 'pk'"
-                command.Parameters.AddWithValue("@table", table)
-                Using reader As SqliteDataReader = command.ExecuteReader()
-                    While reader.Read()
-                        indexes.Add(reader.GetString(0))
-                    End While
-                End Using
-            End Using
-            For Each index As String In indexes
-                Dim indexColumns As New List(Of String)
-                Using command As SqliteCommand = connection.CreateCommand()
-                    command.CommandText = "SELECT name FROM pragma_index_info(@index) ORDER BY seqno"
-                    command.Parameters.AddWithValue("@index", index)
-                    Using reader As SqliteDataReader = command.ExecuteReader()
-                        While reader.Read()
-                            indexColumns.Add(reader.GetString(0))
-                        End While
-                    End Using
-                End Using
+            For Each index As String In Names(connection, "SELECT name FROM pragma_index_list(@name) WHERE [unique] = 1 AND origin <> 'pk'", table)
+                Dim indexColumns As List(Of String) = Names(connection, "SELECT name FROM pragma_index_info(@name) ORDER BY seqno", index)
                 If String.Join(",", indexColumns).Equals(String.Join(",", columns), StringComparison.OrdinalIgnoreCase) Then Return index
             Next
             Return Nothing
+        End Function
+
+        ' The first column of every row a pragma query about one table or index gives.
+        Private Shared Function Names(connection As SqliteConnection, sql As String, name As String) As List(Of String)
+            Dim result As New List(Of String)
+            Using command As SqliteCommand = connection.CreateCommand()
+                command.CommandText = sql
+                command.Parameters.AddWithValue("@name", name)
+                Using reader As SqliteDataReader = command.ExecuteReader()
+                    While reader.Read()
+                        result.Add(reader.GetString(0))
+                    End While
+                End Using
+            End Using
+            Return result
         End Function
 
         ' The values the statement gave the key columns, as SQL Server lists them.
