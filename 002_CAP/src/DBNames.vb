@@ -206,6 +206,8 @@ Public Class DBNames
 
                 If drNameID.Read() Then
                     NameID = drNameID("NameID") + 1
+                Else
+                    NameID = 1
                 End If
 
                 Do

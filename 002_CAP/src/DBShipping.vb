@@ -75,6 +75,8 @@ Public Class DBShipping
 			Dim ReadQuery As OleDb.OleDbDataReader = getuid.ExecuteReader
 			If ReadQuery.Read Then
 				ID = ReadQuery.Item("UID") + 1
+			Else
+				ID = 1
 			End If
 		Else
 			bQuery = DBShipping.bGetQuery(DBName, lstDBCondition, sQuery, "Update")

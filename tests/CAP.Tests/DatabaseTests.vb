@@ -28,6 +28,32 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub ANewStoresFirstItemAddressesAndCustomerAreNumberedFromOne()
+        Dim tables = {"Invt1", "Shipping", "Names"}
+        For Each t In tables
+            TestEnvironment.Execute("CREATE TABLE Kept" & t & " AS SELECT * FROM " & t & "; DELETE FROM " & t)
+        Next
+        Try
+            Dim first As New Model.Domain.Item With {.ItemID = "FIRST-1", .SL = "9900001.0", .Description = "First item", .ListPrice = 2D, .TaxCode = "A"c, .DeptCode = "001.000.001"}
+            first.Save()
+            Assert.Equal(1, New Model.Domain.Item("FIRST-1").InvUID)
+
+            Dim c As New Model.Domain.Customer With {.FirstName = "Fay", .LastName = "First"}
+            c.SaveNew()
+            Assert.Equal("1", Trim(c.ARCode))
+            For Each line In {"48 Mill Lane", "PO Box 12"}
+                Call New Model.Domain.Address With {.ARCode = c.ARCode, .FullName = "Fay First", .Line1 = line, .Line2 = "", .Line3 = "", .Line4 = ""}.Save()
+            Next
+            Dim kept As List(Of Model.Domain.Address) = Model.Domain.Address.LoadList(c.ARCode)
+            Assert.Equal({"48 Mill Lane", "PO Box 12"}, kept.Select(Function(a) Trim(a.Line1)).OrderBy(Function(l) l))
+        Finally
+            For Each t In tables
+                TestEnvironment.Execute("DELETE FROM " & t & "; INSERT INTO " & t & " SELECT * FROM Kept" & t & "; DROP TABLE Kept" & t)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ABadStatementIsReportedThroughTheCallersIError()
         TestEnvironment.Errors.Shown.Clear()
         Dim result = DBTable.Load(New List(Of DBCondition) From {New DBCondition("NoSuchColumn", "=", "x", "Where")}, New DBShipping, "Shipping")
