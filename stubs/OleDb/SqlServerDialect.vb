@@ -8,7 +8,8 @@
 '   - an @name left in the text is an undeclared variable, as on SQL Server;
 '   - a string literal compared with = <> < > gets COLLATE SQLSERVER_CI: text then compares as SQL Server's default
 '     collation compares it, ignoring case and trailing spaces;
-'   - MAX(x) + n takes the numeric maximum of x, so MAX(Invoice) + 1 on a text column gives the next number.
+'   - MAX(x) + n takes the numeric maximum of x, so MAX(Invoice) + 1 on a text column gives the next number;
+'   - a NUL inside a string literal is one more character of the value (SQLite would end the statement there).
 ' Not done, as CAP doesn't need it: TOP, N'...', string lengths (SQLite stores longer text than varchar(n) holds),
 ' case-insensitive unique indexes and ORDER BY on text (SQLite compares those exactly), text-to-int conversion
 ' errors (SQLite compares an int column with 'abc' as unequal instead of failing).
@@ -83,7 +84,9 @@ Namespace Global.System.Data.OleDb
                         End If
                     Loop
                     code.Append(LiteralStart).Append(mLiterals.Count).Append(LiteralEnd)
-                    mLiterals.Add(text.Substring(start, i - start + 1))
+                    Dim quoted As String = text.Substring(start, i - start + 1)
+                    If quoted.Contains(ChrW(0)) Then quoted = "(" & quoted.Replace(ChrW(0), "' || char(0) || '") & ")"
+                    mLiterals.Add(quoted)
                     i += 1
                 ElseIf c = """"c Then
                     Dim close As Integer = text.IndexOf(""""c, i + 1)
