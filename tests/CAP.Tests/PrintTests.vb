@@ -205,6 +205,26 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub ASaleOnAccountPrintsItsSignedCopy()
+        UsePrinter("PRReceipt", "OPOS")
+        TestEnvironment.Execute("INSERT INTO Names (NameID, arcode, LASTNAME) VALUES (7701, 'PRACCT', 'Ames')")
+        Dim setting As PropertyInfo = GetType(CAP.Configuration.StoreSettings).GetProperty("pPrintSignCopyChargeOnAccountReci", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim store = CAP.Configuration.StoreSettings.getInstance()
+        Dim shipped As Object = setting.GetValue(store)
+        setting.SetValue(store, "Yes")
+        Try
+            Dim current As Sale = TwoItemSale()
+            Sale.SetCustomerForSale("PRACCT")
+            Dim charge As New OnAccount(current.Total, "PRACCT")
+            Assert.True(PrinterFunctions.PrintSale(current))
+            ' The receipt, then the copy the customer signs.
+            Assert.Equal(2, JournalJobs().Count)
+        Finally
+            setting.SetValue(store, shipped)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownOposDeviceLeavesThePrintersOffAndPrintSaleFalse()
         UsePrinter("NoSuchPrinter", "OPOS")
         Assert.False(PrinterFunctions.PrintSale(TwoItemSale()))

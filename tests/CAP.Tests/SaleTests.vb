@@ -127,6 +127,41 @@ Public Class SaleTests
     End Sub
 
     <Fact>
+    Public Sub ASaleOfOneTaxedLineIsTaxedToTheNearestCent()
+        Sale.ResetSale()
+        Dim line As New LineItem("SEL.000.001", 10.05D, 4D, "Hardware", "A"c)
+        ' 10.05 x 8% = 0.804; TaxRound is not "Y", so it is not rounded up to 0.81.
+        Assert.Equal(0.8D, Sale.CurrentSale.sTax)
+        Sale.ResetSale()
+    End Sub
+
+    <Fact>
+    Public Sub AReturnedUntaxedLineIsNotTaxed()
+        Sale.ResetSale()
+        Sale.AddItem("SELL-A")
+        Dim food As New LineItem("SEL.000.001", 3.1D, 1D, "Food", "0"c)
+        Dim s As Sale = Sale.CurrentSale
+        Assert.Equal(13.9D, s.Total)
+        s.AddCash(20)
+        s.Save(False)
+        TransactionHelper.MakeReturn(s.Invoice)
+        Assert.Equal(-13.9D, Sale.CurrentSale.AmountOwed)
+        Sale.ResetSale()
+    End Sub
+
+    <Fact>
+    Public Sub AnUnknownCustomerCodeLeavesItemsAtTheirPriceAndSavesNoCustomer()
+        Dim customers = DBNames.LoadList(New List(Of DBCondition)).Count
+        Sale.ResetSale()
+        Sale.SetCustomerForSale("NOBODY-1")
+        Dim s As Sale = Sale.AddItem("SELL-A")
+        Assert.Equal(10D, s.SubTotal)
+        s.AddCash(20)
+        s.Save(False)
+        Assert.Equal(customers, DBNames.LoadList(New List(Of DBCondition)).Count)
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownItemAddsNoLine()
         Sale.ResetSale()
         Dim s = Sale.AddItem("SELL-NONE")

@@ -57,8 +57,8 @@ Public Class TillTests
     <Fact>
     Public Sub AWebOrderIsProcessedIntoASavedSale()
         TestEnvironment.Execute("INSERT INTO Names (NameID, arcode, FIRSTNAME, LASTNAME) VALUES (9102, 'TLWEB', 'Wendy', 'Webb')")
-        TestEnvironment.Execute("INSERT INTO SalesHead1 (SaleID, Invoice, SaleDate, ARCode, TotalSale, SubTotal, Status, Station) " &
-                                "SELECT IFNULL(MAX(SaleID), 0) + 1, printf('%07d', IFNULL(MAX(CAST(Invoice AS INTEGER)), 0) + 1), '20250102', 'TLWEB', 30, 30, 'W', 1 FROM SalesHead1")
+        TestEnvironment.Execute("INSERT INTO SalesHead1 (SaleID, Invoice, SaleDate, ARCode, TotalSale, SubTotal, Status, Station, TendType1, TendAmount1, TendRef1) " &
+                                "SELECT IFNULL(MAX(SaleID), 0) + 1, printf('%07d', IFNULL(MAX(CAST(Invoice AS INTEGER)), 0) + 1), '20250102', 'TLWEB', 30, 30, 'W', 1, 2, 30, 'WEB-5521' FROM SalesHead1")
         Dim order As WebOrder = Assert.Single(WebOrder.GetWOrder(), Function(w) Trim(w.LastName) = "Webb")
         Assert.Equal("01/02/2025", order.SaleDate)
         order.WebOrderProcessed(order.Invoice)
@@ -66,6 +66,8 @@ Public Class TillTests
         Dim head As DBSale = SavedHead(order.Invoice)
         Assert.Equal(" "c, head.Status)
         Assert.Equal(30D, head.TotalSale)
+        ' Paid by check on the web, and still a check once processed.
+        Assert.Equal(2, head.Tenders(0).Type)
     End Sub
 
     <Fact>

@@ -516,6 +516,7 @@ Public Class LineItem
                     tLineItem.Taxed = True
                 Else
                     tLineItem.Taxed = False
+                    tLineItem.TaxCode = "0"
                 End If
 
                 ' The stored discount is kept as it is: the DiscountAmount setter would divide by a

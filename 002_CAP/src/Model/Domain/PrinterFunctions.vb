@@ -335,13 +335,13 @@ Namespace Model.Domain
                 'Depending on config, print Return Recipt and/or On Account
                 'First, Figure out what reciepts we need to print.
                 For Each tender In pSale.lstTender
-                    ' The loop stops at the first card tender. An "On Account" tender listed after
+                    ' The loop stops at the first card tender. An "ON ACCOUNT" tender listed after
                     ' a card tender does not set boolHasOnAccount, but one listed before it does.
                     ' Both "MASTERCARD" and "MASTER CARD" count as card tenders.
                     If tender.PaymentType = "EDC" Or tender.PaymentType = "EBT" Or tender.PaymentType = "JCB" Or tender.PaymentType = "VISA" Or tender.PaymentType = "DISCOVER" Or tender.PaymentType = "MASTERCARD" Or tender.PaymentType = "MASTER CARD" Then
                         boolHASCHARGEBLICK = True
                         Exit For
-                    ElseIf tender.PaymentType = "On Account" Then
+                    ElseIf tender.PaymentType = "ON ACCOUNT" Then
                         boolHasOnAccount = True
                     End If
                 Next

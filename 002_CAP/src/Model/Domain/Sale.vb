@@ -939,6 +939,7 @@ printSale:
         For NDX = 0 To 4
             lstTender.Item(NDX).Amount = oDBSale.Tenders(NDX).Amount
             lstTender.Item(NDX).Authorization = oDBSale.Tenders(NDX).Auth
+            lstTender.Item(NDX).TenderType = oDBSale.Tenders(NDX).Type
 
 
             If lstTender(NDX).Amount <> 0 Then
@@ -1114,7 +1115,7 @@ printSale:
         ' and replacing the current sale.
         If oDBSale.Status <> "P" Then
             If Customer IsNot Nothing Then
-                If Trim(Customer.ARCode).Length > 0 Then
+                If Trim(Customer.ARCode).Length > 0 And Customer.ARCode <> "Empty" Then
                     For Each LI In lstLineItems
                         Dim lastSale As Date = Now
                         ' ROA lines are left out of the customer's sales total and last sale date.

@@ -247,7 +247,7 @@ Public Class Tax
                                 oTax.Taxs = CDec(oTax.Amount * oTax.Rate / 100)
                             End If
 
-                            If Configuration.StoreSettings.getInstance.OhioTaxTables = True Or CType(oCommon.TaxRound, String) = "Y" Then
+                            If Configuration.StoreSettings.getInstance.OhioTaxTables = True Or CType(oCommon.TaxRound, String) <> "Y" Then
                                 oTax.Taxs = Math.Round(oTax.Taxs, 2, MidpointRounding.AwayFromZero)
                             Else
                                 oTax.Taxs = CDec(Math.Round(CType(oTax.Taxs + 0.004, Double), 2, MidpointRounding.AwayFromZero))
