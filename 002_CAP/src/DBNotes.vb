@@ -41,6 +41,8 @@ Public Class DBNotes
         LDBConditionList.Add(LdbCon)
         LdbCon = New DBCondition("LineNum", "=", Me.LineNum, "And")
         LDBConditionList.Add(LdbCon)
+        LdbCon = New DBCondition("FILECODE", "=", Me.FileCode, "And")
+        LDBConditionList.Add(LdbCon)
 
         Dim lstNote As DBNotes = DBNotes.Load(LDBConditionList)
 

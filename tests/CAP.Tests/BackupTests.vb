@@ -97,7 +97,7 @@ Public Class BackupTests
 
     <Fact>
     Public Sub PruningKeepsTheLast30BackupsOnBothServers()
-        Dim names = Enumerable.Range(1, 32).Select(Function(i) "Backup2024" & (100 + i).ToString("0000") & ".zip").ToList()
+        Dim names = Enumerable.Range(1, 33).Select(Function(i) "Backup2024" & (100 + i).ToString("0000")).ToList()
         Dim ftpFolder = Path.Combine(Servers.FtpRoot, "cap", "prune")
         Directory.CreateDirectory(ftpFolder)
         For Each name In names
@@ -107,16 +107,18 @@ Public Class BackupTests
         Assert.Equal(30, Directory.GetFiles(ftpFolder).Length)
 
         Using sftp = Servers.SftpReader()
-            Dim folder = sftp.WorkingDirectory & "/cap-prune/bak"
-            sftp.CreateDirectory(sftp.WorkingDirectory & "/cap-prune")
+            ' An unzipped backup put in its own folder beside 33 older ones, then pruned as AutoBackup does.
+            Dim folder = sftp.WorkingDirectory & "/cap-prune/"
             sftp.CreateDirectory(folder)
             For Each name In names
-                sftp.WriteAllText(folder & "/" & name, name)
+                sftp.CreateDirectory(folder & name)
             Next
-            Call New Backup(True, Servers.Sftp(folder), New List(Of String), "").DeleteBackup(False)
+            Dim job As New Backup(False, Servers.Sftp(folder), New List(Of String), "")
+            job.ah(False)
+            job.DeleteBackup(False)
             Dim left = sftp.ListDirectory(folder).Select(Function(f) f.Name).Where(Function(n) Not n.StartsWith(".")).ToList()
             left.Sort(StringComparer.Ordinal)
-            Assert.Equal(names.Skip(2), left)
+            Assert.Equal(names.Skip(4).Concat({"Backup" & Stamp}), left)
             Servers.SftpRemove(sftp, sftp.WorkingDirectory & "/cap-prune")
         End Using
     End Sub

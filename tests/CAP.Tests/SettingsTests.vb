@@ -50,12 +50,15 @@ Public Class SettingsTests
     <Fact>
     Public Sub DatabaseSettingsSavedAreReadAfresh()
         Dim settings = DatabaseSettings.GetDatabaseSetting()
+        settings.Station = 4
         settings.Save()
+        settings.Station = 1
         Dim fresh = CType(Activator.CreateInstance(GetType(DatabaseSettings), True), DatabaseSettings)
+        settings.Save()
         Assert.Equal(settings.Server, fresh.Server)
         Assert.Equal(settings.DataPath, fresh.DataPath)
         Assert.Equal(settings.DBName, fresh.DBName)
-        Assert.Equal(1, fresh.Station)
+        Assert.Equal(4, fresh.Station)
     End Sub
 
     <Fact>

@@ -80,6 +80,14 @@ Public Class TillTests
     End Sub
 
     <Fact>
+    Public Sub ANoteOfAnotherKindUnderTheSameReferenceLeavesTheCustomersNote()
+        Call New Notes("TLKIND", "Prefers morning delivery", "N"c).Save()
+        Call New Notes("TLKIND", "Needs a new chuck", "t"c).Save()
+        Assert.Equal("Prefers morning delivery", Trim(Notes.LoadCustomerNotes("TLKIND").Text))
+        Assert.Equal("Needs a new chuck", Notes.LoadNotes("t", "TLKIND"))
+    End Sub
+
+    <Fact>
     Public Sub ACardReferenceIsSavedThenUpdatedInPlace()
         Dim ref As New CardRef With {.Invoice = "TL1", .TenderID = "1", .RefNo = "R1", .AuthCode = "A1", .Balance = 5D}
         ref.Save()

@@ -29,8 +29,7 @@ Namespace Configuration
             DBName = GetSetting("CAP Settings", "DATABASE", "DBName", "CAPDATA8")
 
 
-            ' Integer.Parse throws if the stored STATION value is not a whole number. Registry
-            ' value names ignore case, so "Station" written by Save is the same value.
+            ' Integer.Parse throws if the stored STATION value is not a whole number.
             Station = Integer.Parse(GetSetting("CAP Settings", "DATABASE", "STATION", "1"))
             UserName = GetSetting("CAP Settings", "DATABASE", "UserName", "sa")
             Password = GetSetting("CAP Settings", "DATABASE", "Password", "PASSWORD_PLACEHOLDER")
@@ -60,7 +59,7 @@ Namespace Configuration
             SaveSetting("CAP Settings", "DATABASE", "Server", Server)
             SaveSetting("CAP Settings", "DATABASE", "DATAPATH", DataPath)
             SaveSetting("CAP Settings", "DATABASE", "DBName", DBName)
-            SaveSetting("CAP Settings", "DATABASE", "Station", Station.ToString())
+            SaveSetting("CAP Settings", "DATABASE", "STATION", Station.ToString())
             SaveSetting("CAP Settings", "DATABASE", "UserName", UserName)
             SaveSetting("CAP Settings", "DATABASE", "Password", Password)
         End Sub

@@ -184,14 +184,13 @@ Public Class Backup
             Next
 
         Else
-            ' SFTPDelete was given each bare folder name, which the server takes from the login folder, so the
-            ' folder FTPUpload sends to (the whole path) was never pruned. It now prunes that folder once.
+            ' As for FTP, each level of the path from the root is pruned (SFTPDelete was given bare folder names).
             For Each lDirectory As String In ftpList
                 If Len(lDirectory) > 0 Then
                     dir = dir & "/" & lDirectory
+                    sFTPUploader.SFTPDelete(dir)
                 End If
             Next
-            sFTPUploader.SFTPDelete(dir)
 
         End If
 
