@@ -120,7 +120,7 @@ Public Class DBInventory : Inherits DBTable
             Dim cmd As New System.Data.OleDb.OleDbCommand(query, oleDbConnection)
             Dim reader As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader
             If reader.Read = True Then
-                InvUID = If(IsDBNull(reader("LastInvUID")), 1, reader("LastInvUID") + 1)
+                InvUID = If(IsDBNull(reader("LastInvUID")), 11, reader("LastInvUID") + 1)
             End If
             lstDBCondition.Clear()
             success = profileInv.bGetQuery(DBName, lstDBCondition, query, "Insert")

@@ -28,15 +28,20 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub ANewStoresFirstItemAddressesAndCustomerAreNumberedFromOne()
+    Public Sub ANewStoresFirstItemIsNumberedAboveTheSpecialLinesAndSellsFromStockWhileAddressesAndCustomerStartAtOne()
         Dim tables = {"Invt1", "Shipping", "Names"}
         For Each t In tables
             TestEnvironment.Execute("CREATE TABLE Kept" & t & " AS SELECT * FROM " & t & "; DELETE FROM " & t)
         Next
         Try
-            Dim first As New Model.Domain.Item With {.ItemID = "FIRST-1", .SL = "9900001.0", .Description = "First item", .ListPrice = 2D, .TaxCode = "A"c, .DeptCode = "001.000.001"}
+            Dim first As New Model.Domain.Item With {.ItemID = "FIRST-1", .SL = "9900001.0", .Description = "First item", .ListPrice = 2D, .QuanOH = 8, .TaxCode = "A"c, .DeptCode = "001.000.001"}
             first.Save()
-            Assert.Equal(1, New Model.Domain.Item("FIRST-1").InvUID)
+            Assert.Equal(11, New Model.Domain.Item("FIRST-1").InvUID)
+            Model.Domain.Sale.ResetSale()
+            Model.Domain.Sale.AddItem("FIRST-1")
+            Model.Domain.Sale.CurrentSale.AddCash(5)
+            Model.Domain.Sale.CurrentSale.Save(False)
+            Assert.Equal(7, DBInventory.Load(11).QuantityOnHand)
 
             Dim c As New Model.Domain.Customer With {.FirstName = "Fay", .LastName = "First"}
             c.SaveNew()
