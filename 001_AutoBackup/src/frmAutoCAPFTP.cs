@@ -30,8 +30,10 @@ namespace AutoBackup
             // open.
             this.tmrAutoDailyReport.Stop();
 
-            var frmConfig = new frmConfiguration();
-            frmConfig.ShowDialog();
+            using (var frmConfig = new frmConfiguration())
+            {
+                frmConfig.ShowDialog(this);
+            }
 
             this.tmrAutoDailyReport.Start();
         }
