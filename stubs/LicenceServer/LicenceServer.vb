@@ -1,5 +1,5 @@
 ' Stand-in for the licence (registration) web service, which is the maker's server and can't be had
-' here (more in LicenceServer.vbproj). It answers over the contract CAP's RegistrationService/Reference.2.vb
+' here (more in LicenceServer.vbproj). It answers over the contract CAP's RegistrationService/Reference.Contracts.vb
 ' names (actions http://tempuri.org/IRegistrationService/*, data contracts in
 ' http://schemas.datacontract.org/2004/07/RegistrationService) and refuses every request.
 Imports System.Runtime.Serialization
