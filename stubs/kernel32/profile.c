@@ -2,7 +2,7 @@
  * Stand-in for two calls of Windows' kernel32.dll, GetPrivateProfileStringA and
  * WritePrivateProfileStringA, built as libkernel32.so for running CAP under Mono off Windows.
  *
- * Why: CAP's INI class (002_CAP/src/Configuration/DataConnection.vb) declares both with
+ * Why: CAP's INI class (CAP/src/Configuration/DataConnection.vb) declares both with
  * `Declare ... Lib "kernel32"`, and there is no kernel32 on Linux (DllNotFoundException).
  * Mono looks for "kernel32" as libkernel32.so beside the calling assembly, so this library is
  * copied next to CAP.dll (see kernel32.targets).

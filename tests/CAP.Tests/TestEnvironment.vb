@@ -21,7 +21,7 @@ Public NotInheritable Class TestEnvironment
     Public Shared ReadOnly Property RepoRoot As String
         Get
             Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
-            Do Until Directory.Exists(Path.Combine(dir, "002_CAP"))
+            Do Until Directory.Exists(Path.Combine(dir, "CAP"))
                 dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
             Loop
             Return dir
@@ -33,7 +33,7 @@ Public NotInheritable Class TestEnvironment
             If mReady Then Return
             If Directory.Exists(Root) Then Directory.Delete(Root, True)
             Directory.CreateDirectory(DataPath)
-            For Each f In Directory.GetFiles(Path.Combine(RepoRoot, "002_CAP", "src", "DataPath"))
+            For Each f In Directory.GetFiles(Path.Combine(RepoRoot, "CAP", "src", "DataPath"))
                 File.Copy(f, Path.Combine(DataPath, Path.GetFileName(f)))
             Next
             SaveSetting("CAP Settings", "DATABASE", "Provider", "SQLOLEDB")
@@ -56,7 +56,7 @@ Public NotInheritable Class TestEnvironment
             CAP.Configuration.INI.getInstance().WriteData("INVENTORY", "Add tracking for returned Items", "Yes")
             CAP.ErrorHandlerContainer.ErrorHandler = New CAP.ErrorHandler(Errors)
             File.WriteAllBytes(Path.Combine(Root, "CAPDATA8.db"), New Byte() {})
-            Execute(File.ReadAllText(Path.Combine(RepoRoot, "002_CAP", "src", "schema.sql")))
+            Execute(File.ReadAllText(Path.Combine(RepoRoot, "CAP", "src", "schema.sql")))
             Execute(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "seed.sql")))
             mReady = True
         End SyncLock
