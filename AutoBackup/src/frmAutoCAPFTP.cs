@@ -17,7 +17,6 @@ namespace AutoBackup
             InitializeComponent();
         }
 
-        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining | System.Runtime.CompilerServices.MethodImplOptions.NoOptimization)]
         private void CloseToolStripMenuItem_Click(object sender, EventArgs e)
         {
             niCAPBackup.Visible = false;
@@ -54,26 +53,25 @@ namespace AutoBackup
             if (AutoBackupController.CheckSchedule.CheckSchedule("AutoBackup"))
 
             {
-                MockFTPSettings oFTPSettings; 
-                    oFTPSettings = new MockFTPSettings();
+                var oFTPSettings = new MockFTPSettings();
 
                 BackupSettings oBackupSettings = new BackupSettings();
 
                 IBackup backupSettings = oBackupSettings;
                 // The settings are passed by ref, so the loader may replace the instance.
-                var loadBackupSettings = new AutoBackupController.LoadBackupSettings(ref backupSettings);
+                new AutoBackupController.LoadBackupSettings(ref backupSettings);
                 // Casting back throws InvalidCastException if the loader returns an IBackup that
                 // is not BackupSettings.
                 oBackupSettings = (BackupSettings)backupSettings;
 
                 IFTPSettings ftpSettings = oFTPSettings;
                 bool ftpOption = false;
-                var oLoadFTPSettings = new AutoBackupController.LoadFTPSettings(ref ftpSettings, ref ftpOption);
+                new AutoBackupController.LoadFTPSettings(ref ftpSettings, ref ftpOption);
                 // Casting back throws InvalidCastException if the loader returns a different
                 // IFTPSettings type.
                 oFTPSettings = (MockFTPSettings)ftpSettings;
 
-                var oBackupController = new AutoBackupController.BackupFiles(oBackupSettings, oFTPSettings, ftpOption);
+                new AutoBackupController.BackupFiles(oBackupSettings, oFTPSettings, ftpOption);
 
                 
 
