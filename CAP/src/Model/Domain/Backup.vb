@@ -94,8 +94,7 @@ Public Class Backup
             Next
 
             For Each s As String In mBackupList
-                ' The name was taken after the last "\" only, so off Windows a folder's file (listed with "/") was sent
-                ' under its whole path.
+                ' The name is what follows the last "\" or "/" (off Windows a folder's files are listed with "/").
                 Dim filename As String = s.Substring(s.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
                 ftpUploader.Upload(s, dir & "/" & filename)
             Next
@@ -184,7 +183,7 @@ Public Class Backup
             Next
 
         Else
-            ' As for FTP, each level of the path from the root is pruned (SFTPDelete was given bare folder names).
+            ' As for FTP, each level of the path from the root is pruned.
             For Each lDirectory As String In ftpList
                 If Len(lDirectory) > 0 Then
                     dir = dir & "/" & lDirectory
@@ -218,7 +217,7 @@ Public Class Backup
     ''' </summary>
     Public Sub CopyFile(ByVal s As String)
         Try
-            ' As in FTPUpload: the name is what follows the last "\" or "/" (it was "\" only).
+            ' As in FTPUpload: the name is what follows the last "\" or "/".
             Dim filename As String = s.Substring(s.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
 
             If Not Directory.Exists(Me.mLocalDirectory) Then

@@ -58,8 +58,7 @@ Namespace Model.Domain
         End Sub
 
         Public Shared Sub CreateQuotePDF(referance As String)
-            ' (A local document here lost the earlier pages: each rebuild saved its own page and
-            ' the outer call then saved page 1 over it.)
+            ' Page 1 starts the shared document; later pages are added to it.
             If PageNum = 1 Then pdf = New PdfDocument
 
             'Move the passed on item to the class
@@ -147,8 +146,7 @@ Namespace Model.Domain
 
             'This area deals with the pdf functions of the software
 
-            ' (A local document here lost the earlier pages: each rebuild saved its own page and
-            ' the outer call then saved page 1 over it.)
+            ' Page 1 starts the shared document; later pages are added to it.
             If PageNum = 1 Then pdf = New PdfDocument
 
             'Move the passed on item to the class
@@ -168,7 +166,7 @@ Namespace Model.Domain
 
             'Print out the Document Type Be it an Invoice/Quote/Sale
 
-            ' The invoice is titled with the Invoice label (it was drawn with the Quote label).
+            ' The invoice is titled with the Invoice label.
             DocumentType(StyleSheet.getInstance.PrinterOutput.Invoice)
 
             'Print out the Store and Station Numbers
@@ -266,7 +264,7 @@ Namespace Model.Domain
             For Each tax In currsale.lstTaxes
                 If tax.Amount > 0 Then
                     labels &= ssheet.PrinterOutput.Tax & " " & tax.Rate & vbCrLf
-                    ' Taxs is the tax charged; Amount, which was drawn here, is the taxed basis.
+                    ' Taxs is the tax charged; Amount is the taxed basis.
                     amounts &= tax.Taxs.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance.Main.currencyCode)) & vbCrLf
 
                     gfx.DrawString(labels, oFont, XBrushes.Black, rectLabel, XStringFormats.TopLeft)

@@ -101,7 +101,7 @@ Namespace Model.Domain
                 Try
                     If Not IsInsideRestorePath(RestorePath & "\" & entry.FileName) Then Continue For
                     entry.Extract(RestorePath, ExtractExistingFileAction.OverwriteSilently)
-                    ' The separator was missing here, so SQLRestore looked for the .bak beside RestorePath, not in it.
+                    ' With the separator SQLRestore finds the .bak inside RestorePath.
                     If entry.FileName.Contains("sqlbackup/" & DatabaseSettings.GetDatabaseSetting.DBName) Then zipList.Add(RestorePath & "\" & entry.FileName)
                 Catch ex As Ionic.Zip.BadReadException
                     Dim w As StreamWriter = File.AppendText(RestorePath & "\unziperror.log")
@@ -135,9 +135,8 @@ Namespace Model.Domain
                 End If
             Next
             backupfile = backupfile.Replace("/", "\")
-            ' This folder was "c:\backup": Mono maps backslashes but not drive letters, so off Windows that named a
-            ' folder "c:\backup" in the working directory. "\backup" is the root of the program's drive (C: as installed),
-            ' /backup off Windows.
+            ' "\backup" is the root of the program's drive (C: as installed), /backup off Windows: Mono maps backslashes
+            ' but not drive letters.
             If Not IO.Directory.Exists("\backup") Then IO.Directory.CreateDirectory("\backup")
             If IO.File.Exists("\backup\rest.bak") Then IO.File.Delete("\backup\rest.bak")
             IO.File.Move(backupfile, "\backup\rest.bak")
@@ -167,7 +166,7 @@ Namespace Model.Domain
             Dim cSrvConn As New Microsoft.SqlServer.Management.Common.ServerConnection(Configuration.DatabaseSettings.GetDatabaseSetting.Server _
                         , Configuration.DatabaseSettings.GetDatabaseSetting.UserName, Configuration.DatabaseSettings.GetDatabaseSetting.Password)
             Dim server As New Microsoft.SqlServer.Management.Smo.Server(cSrvConn)
-            Dim backuppath = "\backup" ' was "c:\backup", see SQLRestore
+            Dim backuppath = "\backup" ' see SQLRestore
             bkp.Action = Microsoft.SqlServer.Management.Smo.BackupActionType.Database
             bkp.Database = DatabaseSettings.GetDatabaseSetting.DBName
             If Not IO.Directory.Exists(backuppath) Then IO.Directory.CreateDirectory(backuppath)
