@@ -7,8 +7,7 @@
 Namespace Microsoft.PointOfService
 
     ''' <summary>
-    ''' Receipt is 2, as in UnifiedPOS: OposPrinter passes the plain number 2 as the station of
-    ''' PrintBitmap.
+    ''' Receipt is 2, as in UnifiedPOS.
     ''' </summary>
     Public Enum PrinterStation
         Receipt = 2

@@ -19,7 +19,7 @@ Namespace PresentationModel
         If (StoreSettings.getInstance.ShowSubDescOnMain = True) Then
           If (.SubDescription IsNot Nothing) Then
             If (Not Trim(.SubDescription) = "") Then
-              Description += Chr(13) + Chr(10) + "- " + .SubDescription
+              Description += vbCrLf + "- " + .SubDescription
             End If
           End If
         End If

@@ -50,7 +50,7 @@ Public Class LayawayPayment
         Me.SL = "~ROAL"
         Me.Ordererd = 1
         Me.Shipped = 1
-        Me.InvUID = 3
+        Me.InvUID = LineItem.ITMtype.RoAL
         Me.Amount = pAmount
     End Sub
 

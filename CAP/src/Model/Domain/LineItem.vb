@@ -154,7 +154,7 @@ Public Class LineItem
         Description = "Rounding"
         DiscountType = DBSaleLine.DiscountTypes.None
         SL = "0"
-        InventoryUID = 0
+        InventoryUID = ITMtype.None
         Qty = 0
         ' / on integers is floating division in VB, so 125 gives 1.25.
         SalePrice = cost / 100
@@ -252,7 +252,7 @@ Public Class LineItem
         Store = Common.Instance.StoreNumber
         SL = "~NONSTK"
         DepartmentCode = pDeptCode
-        InventoryUID = 1
+        InventoryUID = ITMtype.NonStock
         Cost = pCost
         Description = pDepartmentName
         Qty = 1
@@ -275,10 +275,10 @@ Public Class LineItem
         CreateDollarDiscount = New LineItem
         With CreateDollarDiscount
             .Description = "Discount"
-            .DiscountType = 5
+            .DiscountType = DBSaleLine.DiscountTypes.AmountOff
             .Exception = "DD"
             .SL = "~DISCNT"
-            .InventoryUID = 4
+            .InventoryUID = ITMtype.DI
             .Qty = 1
             .LineTotal = pdDiscount * -1
             .SalePrice = pdDiscount * -1
@@ -307,7 +307,7 @@ Public Class LineItem
             .Exception = "CD"
             ' The trailing space is part of the code and is saved as it stands.
             .SL = "~DPOUT "
-            .InventoryUID = -1
+            .InventoryUID = ITMtype.DP
             .Qty = 1
             .LineTotal = pAmount
             .SalePrice = pAmount
@@ -329,9 +329,9 @@ Public Class LineItem
 
         With CreateStoreCoupon
             .Description = "Store Coupon"
-            .DiscountType = 0
+            .DiscountType = DBSaleLine.DiscountTypes.None
             .SL = "~SCOUPN"
-            .InventoryUID = 8
+            .InventoryUID = ITMtype.PSC
             .Qty = 1
             .SalePrice = CouponAmount * -1
             .LineTotal = CouponAmount * -1
@@ -350,9 +350,9 @@ Public Class LineItem
 
         With CreateVendorCoupon
             .Description = "Vendor Coupon"
-            .DiscountType = 0
+            .DiscountType = DBSaleLine.DiscountTypes.None
             .SL = "~VCOUPN"
-            .InventoryUID = 7
+            .InventoryUID = ITMtype.PVC
             .Qty = 1
             .SalePrice = CouponAmount * -1
             .LineTotal = CouponAmount * -1
@@ -374,7 +374,7 @@ Public Class LineItem
             .Description = "Frequent Buyer Reward"
             .DiscountType = 3
             .SL = "~DISCNT"
-            .InventoryUID = 4
+            .InventoryUID = ITMtype.DI
             .Qty = 1
             .SalePrice = DiscountAmount * -1
             .LineTotal = DiscountAmount * -1

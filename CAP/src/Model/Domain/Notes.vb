@@ -53,7 +53,7 @@ Public Class Notes
 
             For Each note As DBNotes In n
                 If note.FileCode = "a" Then
-                    Dim rowItems() As String = note.Text.Split(Chr(10))
+                    Dim rowItems() As String = note.Text.Split(ControlChars.Lf)
 
                     Dim rows As New List(Of String)
                     Dim lst As New List(Of String)

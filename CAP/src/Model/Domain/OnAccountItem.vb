@@ -10,7 +10,7 @@ Public Class OnAccountItem
         Dim p_oSale = Sale.CurrentSale
         p_oLI.SalePrice = pdAmount
         p_oLI.Qty = 1
-        p_oLI.InventoryUID = 2
+        p_oLI.InventoryUID = LineItem.ITMtype.RoA
         p_oLI.SL = "~ROA     "
         p_oLI.Description = "Received on Account"
         p_oLI.Reference = psReference

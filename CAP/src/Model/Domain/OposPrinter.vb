@@ -118,7 +118,7 @@ Public Class OposPrinter
             ' ColumnPad with an empty value gives 26 spaces between the date and the time.
             line = pSale.SaleDate.ToString("d") + ColumnPad(26, "", True) + pSale.SaleDate.ToString("t") + vbCrLf
             Printer.PrintNormal(PrinterStation.Receipt, line)
-            line = Chr(27) + "|cA" + Chr(27) + "|bC" + Chr(27) + "|2C" + "SALE" + vbCrLf + vbCrLf
+            line = Center + Bold + PrintDouble + "SALE" + vbCrLf + vbCrLf
             Printer.PrintNormal(PrinterStation.Receipt, line)
 
             For count = 0 To pSale.lstTender.Count - 1
@@ -155,17 +155,17 @@ Public Class OposPrinter
                     Printer.PrintNormal(PrinterStation.Receipt, line)
                     line = Left + ColumnPad(15, "APPROVAL:", False) + pSale.lstTender(count).HostCode + vbCrLf + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
-                    line = Chr(27) + "|lA" + Chr(27) + "|bC" + Chr(27) + "|2C" + ColumnPad(15, "TOTAL", False) + FormatCurrency(pSale.lstTender(count).Amount) + vbCrLf + vbCrLf
+                    line = Left + Bold + PrintDouble + ColumnPad(15, "TOTAL", False) + FormatCurrency(pSale.lstTender(count).Amount) + vbCrLf + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
-                    line = Chr(27) + "|lA" + "I agree to pay above total amount" + vbCrLf
+                    line = Left + "I agree to pay above total amount" + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
-                    line = Chr(27) + "|lA" + "according to card issuer agreement" + vbCrLf + vbCrLf
+                    line = Left + "according to card issuer agreement" + vbCrLf + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
                     Call SignaturePrint(pSale)
 
                 End If
             Next
-            line = Chr(27) + "|cA" + Chr(27) + "|bC" + Chr(27) + "|2C" + "APPROVED"
+            line = Center + Bold + PrintDouble + "APPROVED"
             Printer.PrintNormal(PrinterStation.Receipt, line)
 
         End If
@@ -179,7 +179,7 @@ Public Class OposPrinter
 
             line = pSale.SaleDate.ToString("d") + ColumnPad(26, "", True) + pSale.SaleDate.ToString("t") + vbCrLf
             Printer.PrintNormal(PrinterStation.Receipt, line)
-            line = Chr(27) + "|cA" + Chr(27) + "|bC" + Chr(27) + "|2C" + "SALE" + vbCrLf + vbCrLf
+            line = Center + Bold + PrintDouble + "SALE" + vbCrLf + vbCrLf
             Printer.PrintNormal(PrinterStation.Receipt, line)
 
             For count = 0 To pSale.lstTender.Count - 1
@@ -203,20 +203,20 @@ Public Class OposPrinter
                     Printer.PrintNormal(PrinterStation.Receipt, line)
                     line = Left + ColumnPad(15, "APPROVAL:", False) + pSale.lstTender(count).HostCode + vbCrLf + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
-                    line = Chr(27) + "|lA" + Chr(27) + "|bC" + Chr(27) + "|2C" + ColumnPad(15, "TOTAL", False) + FormatCurrency(pSale.lstTender(count).Amount) + vbCrLf + vbCrLf
+                    line = Left + Bold + PrintDouble + ColumnPad(15, "TOTAL", False) + FormatCurrency(pSale.lstTender(count).Amount) + vbCrLf + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
-                    line = Chr(27) + "|lA" + "I agree to pay above total amount" + vbCrLf
+                    line = Left + "I agree to pay above total amount" + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
-                    line = Chr(27) + "|lA" + "according to card issuer agreement" + vbCrLf + vbCrLf
+                    line = Left + "according to card issuer agreement" + vbCrLf + vbCrLf
                     Printer.PrintNormal(PrinterStation.Receipt, line)
                     Call SignaturePrint(pSale)
 
                 End If
             Next
-            line = Chr(27) + "|cA" + Chr(27) + "|bC" + Chr(27) + "|2C" + "APPROVED" + vbCrLf
+            line = Center + Bold + PrintDouble + "APPROVED" + vbCrLf
             Printer.PrintNormal(PrinterStation.Receipt, line)
 
-            line = Chr(27) + "|cA" + "CUSTOMER COPY"
+            line = Center + "CUSTOMER COPY"
             Printer.PrintNormal(PrinterStation.Receipt, line)
 
         End If
@@ -406,7 +406,7 @@ Public Class OposPrinter
 
             Call Open()
             Call CompanyPrint()
-            Printer.PrintNormal(PrinterStation.Receipt, Chr(27) + "|cA" + "***" + sheet.PrinterOutput.WorkOrder.ToUpper + "***" + vbCrLf)
+            Printer.PrintNormal(PrinterStation.Receipt, Center + "***" + sheet.PrinterOutput.WorkOrder.ToUpper + "***" + vbCrLf)
             Call PrintCurrentDateTime()
             Call EmptyLine()
             Printer.PrintNormal(PrinterStation.Receipt, Left + sheet.PrinterOutput.WorkOrder + ":")
@@ -516,7 +516,7 @@ Public Class OposPrinter
 
             Call Open()
             Call CompanyPrint()
-            Printer.PrintNormal(PrinterStation.Receipt, Chr(27) + "|cA" + "***" + sheet.PrinterOutput.Quote + "***" + vbCrLf)
+            Printer.PrintNormal(PrinterStation.Receipt, Center + "***" + sheet.PrinterOutput.Quote + "***" + vbCrLf)
             Call PrintCurrentDateTime()
             Call LinePrint()
             Call LineItemPrint(CurrentSale)
@@ -567,7 +567,7 @@ Public Class OposPrinter
             End If
         Next
 
-        Call Me.PrinteLineCenter(Chr(27) & "|lA" + "______________________" + vbCrLf)
+        Call Me.PrinteLineCenter(Left + "______________________" + vbCrLf)
         Call Me.PrinteLineCenter(Left + String.Format("{0:C2}", TotalDrawer).PadLeft(7) & "  " & sheet.PrinterOutput.Total + vbCrLf)
 
     End Sub
@@ -646,7 +646,7 @@ Public Class OposPrinter
                 Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
             End If
         Next
-        printLn = Chr(27) + "|rA" + Chr(27) + "|bC" + Chr(27) + "|2C" + StyleSheet.getInstance().PrinterOutput.Total + " " + l.Total.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
+        printLn = Right + Bold + PrintDouble + StyleSheet.getInstance().PrinterOutput.Total + " " + l.Total.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
         printLn = printLn + vbCrLf
 
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
@@ -731,11 +731,11 @@ Public Class OposPrinter
 
             If CAP.Configuration.StationSettings.getInstance().Printer.PrintCompanyName() = True Then
                 ' A logo.bmp in the data path replaces the text company name. Its arguments are
-                ' receipt station 2, bitmap width -11 (as is) and alignment -2 (centered).
+                ' the receipt station, bitmap width -11 (as is) and alignment -2 (centered).
                 If System.IO.File.Exists(CAP.Configuration.DatabaseSettings.GetDatabaseSetting().DataPath + "\logo.bmp") Then
-                    Printer.PrintBitmap(2, Configuration.DatabaseSettings.GetDatabaseSetting().DataPath + "\logo.bmp", -11, -2)
+                    Printer.PrintBitmap(PrinterStation.Receipt, Configuration.DatabaseSettings.GetDatabaseSetting().DataPath + "\logo.bmp", -11, -2)
                 Else
-                    printLn = Chr(27) + "|bC" + Chr(27) + "|cA" + Chr(27) + "|2C" + .Company + vbCrLf + vbCrLf
+                    printLn = Bold + Center + PrintDouble + .Company + vbCrLf + vbCrLf
                 End If
             End If
 
@@ -808,7 +808,7 @@ Public Class OposPrinter
         Dim printLn As String
 
         If pSale.Status = "V" Then
-            printLn = Chr(27) + "|cA" + Chr(27) + "|bC" + Chr(27) + "|2C" + "*** VOID ***" + vbCrLf + vbCrLf
+            printLn = Center + Bold + PrintDouble + "*** VOID ***" + vbCrLf + vbCrLf
             Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
             ' A voided sale always prints its line items.
             reprintNoLineItems = True
@@ -836,12 +836,12 @@ Public Class OposPrinter
 
     Public Sub DashedLinePrint()
         Dim printLn As String
-        printLn = Chr(27) + "|cA" + "----------------------------------------" + vbCrLf
+        printLn = Center + "----------------------------------------" + vbCrLf
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
     End Sub
     Public Sub LinePrint()
         Dim printLn As String
-        printLn = Chr(27) + "|cA" + "________________________________________" + vbCrLf
+        printLn = Center + "________________________________________" + vbCrLf
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
     End Sub
 
@@ -959,7 +959,7 @@ Public Class OposPrinter
             End If
         Next
         ' The grand total prints bold, double-wide and right-aligned.
-        printLn = Chr(27) + "|rA" + Chr(27) + "|bC" + Chr(27) + "|2C" + StyleSheet.getInstance().PrinterOutput.Total + " " + pSale.Total.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
+        printLn = Right + Bold + PrintDouble + StyleSheet.getInstance().PrinterOutput.Total + " " + pSale.Total.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
 
         Call Printer.PrintNormal(PrinterStation.Receipt, printLn)
     End Sub
@@ -1118,34 +1118,34 @@ Public Class OposPrinter
     End Property
 
     ''' <summary>
-    ''' Select Case compares numerically against the Integer cases, so "05" matches Case 5. Numbers
-    ''' outside -1 to 10 come back exactly as given.
+    ''' The ID is compared as text with each ITMtype value's number, so "05" matches nothing. Any
+    ''' other ID, Nothing included, comes back exactly as given.
     ''' </summary>
     Private Function CorrectSL(ByVal p1 As String) As String
         Select Case p1
-            Case -1
+            Case CStr(LineItem.ITMtype.DP)
                 Return "~DPOUT"
-            Case 0
+            Case CStr(LineItem.ITMtype.None)
                 Return "0"
-            Case 1
+            Case CStr(LineItem.ITMtype.NonStock)
                 Return "~NONSTK"
-            Case 2
+            Case CStr(LineItem.ITMtype.RoA)
                 Return "~ROA"
-            Case 3
+            Case CStr(LineItem.ITMtype.RoAL)
                 Return "~ROAL"
-            Case 4
+            Case CStr(LineItem.ITMtype.DI)
                 Return "~DISCNT"
-            Case 5
+            Case CStr(LineItem.ITMtype.PR)
                 Return "~PAYROL"
-            Case 6
+            Case CStr(LineItem.ITMtype.PO)
                 Return "~POUT"
-            Case 7
+            Case CStr(LineItem.ITMtype.PVC)
                 Return "~VCOUPN"
-            Case 8
+            Case CStr(LineItem.ITMtype.PSC)
                 Return "~SCOUPN"
-            Case 9
+            Case CStr(LineItem.ITMtype.PVD)
                 Return "~VDSCNT"
-            Case 10
+            Case CStr(LineItem.ITMtype.RoALtax)
                 Return "~ROALTX"
             Case Else
                 Return p1

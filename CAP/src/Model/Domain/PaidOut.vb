@@ -19,7 +19,7 @@ Public Class PaidOut
         liThis.SalePrice = pdAmount
         liThis.Qty = 1
         liThis.SetTax("0")
-        liThis.InventoryUID = 6
+        liThis.InventoryUID = LineItem.ITMtype.PO
         liThis.SL = "~POUT"
         Dim tThis As Tender
         ' Trim turns Nothing into an empty string, so a missing or blank account code gives a cash

@@ -73,7 +73,7 @@ Public Class QtyPrice
                                     End If
                                     If qtyPriceRec.Price < Litem.SalePrice Then
                                         Litem.DiscountAmount = Litem.ListPrice - qtyPriceRec.Price
-                                        Litem.DiscountType = 2
+                                        Litem.DiscountType = LineItem.DiscountTypeEnum.Qty
                                     End If
                                 End If
                             Next
@@ -84,7 +84,7 @@ Public Class QtyPrice
                             Dim RequiredQty As Integer = System.Convert.ToInt32(qtyPriceRec.Qty)
                             Dim NewLineItem As New LineItem(qtyPriceRec.SL, Nothing)
                             NewLineItem.Qty = 0
-                            NewLineItem.DiscountType = 2
+                            NewLineItem.DiscountType = LineItem.DiscountTypeEnum.Qty
                             Dim RemoveLineItem As New Generic.List(Of LineItem)
                             For Each Litem As LineItem In lstLineItems
                                 If Litem.InventoryUID = CDbl(InvUID) And Litem.Qty > 0 Then
@@ -148,7 +148,7 @@ Public Class QtyPrice
                                     If qtyPriceRec.Price / qtyPriceRec.Qty < Litem.SalePrice Then
                                         Litem.DiscountAmount = Litem.ListPrice - (qtyPriceRec.Price / qtyPriceRec.Qty)
                                         Litem.Description = Litem.Description
-                                        Litem.DiscountType = 2
+                                        Litem.DiscountType = LineItem.DiscountTypeEnum.Qty
 
                                     End If
                                 End If
@@ -180,7 +180,7 @@ Public Class QtyPrice
                                 If FreeChkQty < 1 Then
                                     Dim FreeItem As New LineItem(qtyPriceRec.SL, Nothing)
                                     FreeItem.DiscountAmount = ListPrice
-                                    FreeItem.DiscountType = 2
+                                    FreeItem.DiscountType = LineItem.DiscountTypeEnum.Qty
                                     ' For example, 6 units with Qty 2 gives 3 free units. CInt
                                     ' rounds a fractional quotient to the nearest even integer.
                                     FreeItem.Qty = CInt(chkQty2 / qtyPriceRec.Qty)
@@ -191,7 +191,7 @@ Public Class QtyPrice
                                     ' Relies on LineNum equalling the line's position in
                                     ' lstLineItems.
                                     lstLineItems(FDisIndex).Qty = lstLineItems(FDisIndex).Qty - FreeItem.Qty
-                                    lstLineItems(FDisIndex).DiscountType = 2
+                                    lstLineItems(FDisIndex).DiscountType = LineItem.DiscountTypeEnum.Qty
                                 End If
                             End If
                         End If
@@ -206,7 +206,7 @@ Public Class QtyPrice
     ''' Clears every discount field and resets SalePrice to ListPrice.
     ''' </summary>
     Private Sub restoreListPrice(ByRef lItem As LineItem)
-        lItem.DiscountType = 0
+        lItem.DiscountType = LineItem.DiscountTypeEnum.notDefined
         lItem.DiscountAmount = 0
         lItem.DiscountPercent = 0.0
         lItem.SalePrice = lItem.ListPrice

@@ -2284,35 +2284,34 @@ Exit_If:
 #Region "Correct Inventory ID"
 
         ''' <summary>
-        ''' ID is compared with Integer cases, so VB converts the text to a number first. "07" and
-        ''' "7.0" both match Case 7, Nothing converts to 0 and returns "0", and non-numeric text
-        ''' throws InvalidCastException. Any number not listed is returned unchanged.
+        ''' ID is compared as text with each ITMtype value's number, so "07" and "7.0" match
+        ''' nothing. Any other ID, Nothing included, is returned unchanged.
         ''' </summary>
         Private Function CorrectInvID(ByVal ID As String) As String
             Select Case ID
-                Case -1
+                Case CStr(LineItem.ITMtype.DP)
                     Return "~DPOUT"
-                Case 0
+                Case CStr(LineItem.ITMtype.None)
                     Return "0"
-                Case 1
+                Case CStr(LineItem.ITMtype.NonStock)
                     Return "~NONSTK"
-                Case 2
+                Case CStr(LineItem.ITMtype.RoA)
                     Return "~ROA"
-                Case 3
+                Case CStr(LineItem.ITMtype.RoAL)
                     Return "~ROAL"
-                Case 4
+                Case CStr(LineItem.ITMtype.DI)
                     Return "~DISCNT"
-                Case 5
+                Case CStr(LineItem.ITMtype.PR)
                     Return "~PAYROL"
-                Case 6
+                Case CStr(LineItem.ITMtype.PO)
                     Return "~POUT"
-                Case 7
+                Case CStr(LineItem.ITMtype.PVC)
                     Return "~VCOUPN"
-                Case 8
+                Case CStr(LineItem.ITMtype.PSC)
                     Return "~SCOUPN"
-                Case 9
+                Case CStr(LineItem.ITMtype.PVD)
                     Return "~VDSCNT"
-                Case 10
+                Case CStr(LineItem.ITMtype.RoALtax)
                     Return "~ROALTX"
                 Case Else
                     Return ID
