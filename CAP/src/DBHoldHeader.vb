@@ -74,7 +74,6 @@ Public Class DBHoldHeader
         Total = pReader.Item("Total")
         TaxCount = pReader.Item("TaxCount")
         For nIndex = 1 To 3
-            Dim pTax As New DBTax
             Tax.Item(nIndex - 1).Rate = pReader.Item("TaxRate" & nIndex)
             Tax.Item(nIndex - 1).Amount = pReader.Item("TaxAmount" & nIndex)
             Tax.Item(nIndex - 1).Tax = pReader.Item("TaxTax" & nIndex)

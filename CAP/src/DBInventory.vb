@@ -230,8 +230,7 @@ Public Class DBInventory : Inherits DBTable
 
     Public Overloads Shared Function LoadList(ByVal lstDBCondition As List(Of DBCondition)) As List(Of DBInventory)
         Dim profile As New DBInventory
-        Dim lstDBStoreProfile As List(Of DBInventory) = DBTable.LoadList(lstDBCondition, profile, DBName)
-        Return lstDBStoreProfile
+        Return DBTable.LoadList(lstDBCondition, profile, DBName)
     End Function
 
 #End Region

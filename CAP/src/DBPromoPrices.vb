@@ -98,7 +98,7 @@ Public Class DBPromoPrices
             bQueried = DBLoad.bGetQuery(DBName, lDBConditionList, sQuery, "Insert")
         Else
             lDBConditionList.Clear()
-            Dim dbcondition As New DBCondition("Dept", "=", CStr(Me.Dept), "Where")
+            Dim dbcondition As New DBCondition("Dept", "=", Me.Dept, "Where")
             lDBConditionList.Add(dbcondition)
             dbcondition = New DBCondition("SL", "=", Me.SL, "and")
             lDBConditionList.Add(dbcondition)

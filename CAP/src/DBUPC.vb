@@ -21,7 +21,6 @@ Public Class DBUPC
     Public Shared Function LoadByUPC(psUPC As String) As DBUPC
         Dim lstDBCondition As New List(Of DBCondition)
         Dim DBCondition As New DBCondition("UPC", "=", psUPC, "Where")
-        Dim DBUPC As New DBUPC
         lstDBCondition.Add(DBCondition)
 
         Return Load(lstDBCondition)

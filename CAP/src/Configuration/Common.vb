@@ -50,7 +50,6 @@ Public Class Common
     Private Sub New()
         Try
             Dim com As DBCommon = DBCommon.GetCommon
-            Dim NewTaxRate As Boolean = False
             Country = com.CountryID
             OrderOfLookup = com.OrderOfLookup
             TaxRate = com.TaxRate

@@ -58,7 +58,7 @@ Public Class HotKeyAddItemHelper
         ' Only type 1 buttons add their TypeString to the sale as an item with quantity 1. Other
         ' types do nothing here.
         If KeyContainer.Instance().HotKeys.HotKeySet(SetIndex).Group(GroupIndex).HotKeyButton(ButtonIndex).Type = 1 Then
-           Dim AddEmptySale As Sale = Sale.AddItem(sltemp, 1, False)
+           Sale.AddItem(sltemp, 1, False)
         End If
 
     End Sub

@@ -91,7 +91,6 @@ Public Class HK
     End Sub
     Private Sub CreateXMLSet(ByRef Doc As XmlDocument, ByVal DocRoot As Xml.XmlElement)
 
-        Dim docNode As XmlNode = Doc.SelectSingleNode("choclate")
         Dim nNode As XmlNode
         nNode = Doc.CreateElement("set")
         DocRoot.AppendChild(nNode)

@@ -16,8 +16,7 @@ Public Class DBMgr
     End Function
 
     Public Shared Function getDBConnection() As DBConnection
-        Dim mDBMgr As DBMgr = Instance()
-        Return mDBMgr.Connection
+        Return Instance().Connection
     End Function
 
     Public Function getDB() As DBConnection

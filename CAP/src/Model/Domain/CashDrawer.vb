@@ -75,7 +75,6 @@ Public Class CashDrawer
         End If
         Sales = DBSale.LoadList(condition)
         Dim myTenders As List(Of TenderType) = TenderType.GetTenders
-        Dim reportList As New List(Of String)
         Dim key As String
         report = New Dictionary(Of String, Decimal)
         ' Every known tender is seeded with 0 so that tenders with no sales still appear.

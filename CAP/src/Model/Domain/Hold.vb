@@ -215,7 +215,6 @@ Namespace Model.Domain
                 .SubTotal = SubTotal
                 ' Exactly three tax slots are written, so lstTax needs at least three entries.
                 For x As Integer = 0 To 2
-                    Dim ltax As New DBTax
                     .Tax(x).Amount = lstTax(x).Amount
                     .Tax(x).Rate = lstTax(x).Rate
                     .Tax(x).Tax = lstTax(x).Taxs

@@ -125,7 +125,6 @@ Public Class Item
         Dim lDBMgr = CAP.Data.DBMgr.Instance
         Dim lDBConnection = lDBMgr.getDB
         Dim lCAPCONFIGCommon = Configuration.Common.Instance
-        Dim lstDBTable As New List(Of DBTable)
         GetItem = New DBInventory
 
         'Get item using record number

@@ -136,8 +136,7 @@ Public Class LineItem
     Public Shared Function Copy(value As LineItem) As LineItem
         ' MemberwiseClone is shallow, so Item, SellingSalesCode and SaleException are shared with
         ' the original.
-        Dim temp As LineItem = value.MemberwiseClone()
-        Return temp
+        Return value.MemberwiseClone()
     End Function
     Public Shared Function CopyList(lstLineItems As List(Of LineItem)) As List(Of LineItem)
         Dim lst As List(Of LineItem) = New List(Of LineItem)
@@ -477,7 +476,6 @@ Public Class LineItem
 
     Public Sub DiscountPercentAmount(ByRef value As Decimal)
 
-        Dim amount As Decimal = ListPrice - SalePrice
 
         ' Replaces any existing discount, because the setter works from ListPrice.
         DiscountPercent = value

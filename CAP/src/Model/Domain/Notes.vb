@@ -41,7 +41,6 @@ Public Class Notes
 
         Dim Conditions As New List(Of DBCondition)
         Dim c As New DBCondition("REFCODE", "=", "1", "Where")
-        Dim t As Notes = New Notes
         Dim n As List(Of DBNotes)
 
         Dim cityTaxes As New Dictionary(Of String, Decimal)
@@ -100,7 +99,6 @@ Public Class Notes
     Shared Function LoadCustomerNotes(ByVal ARCode As String) As Notes
         Dim Conditions As New List(Of DBCondition)
         Dim c As New DBCondition("REFCODE", "=", ARCode, "Where")
-        Dim t As Notes = New Notes
         Conditions.Add(c)
         Conditions.Add(New DBCondition("FILECODE", "=", "N", "And"))
         Conditions.Add(New DBCondition("LINENUM", "", "", "ORDER BY"))
@@ -129,7 +127,6 @@ Public Class Notes
     Public Shared Function LoadItemNotes(item As DBInventory) As Notes
         Dim Conditions As New List(Of DBCondition)
         Dim c As New DBCondition("REFCODE", "=", DBInventory.sSLPack(item.SL), "Where")
-        Dim t As Notes = New Notes
         Conditions.Add(c)
         c = New DBCondition("FILECODE", "=", "i", "And")
         Conditions.Add(c)
@@ -163,7 +160,6 @@ Public Class Notes
     Public Shared Function LoadNotes(ByVal val As String, ByVal Num As Integer) As String
         Dim Conditions As New List(Of DBCondition)
         Dim c As New DBCondition("REFCODE", "=", Num, "Where")
-        Dim t As Notes = New Notes
         Conditions.Add(c)
         c = New DBCondition("FILECODE", "=", val, "And")
         Conditions.Add(c)
@@ -177,7 +173,6 @@ Public Class Notes
 
         Dim Conditions As New List(Of DBCondition)
         Dim c As New DBCondition("REFCODE", "=", RefCode, "Where")
-        Dim t As Notes = New Notes
         Conditions.Add(c)
         c = New DBCondition("FILECODE", "=", FileCode, "And")
         Conditions.Add(c)

@@ -966,7 +966,6 @@ Public Class OposPrinter
 
     Public Sub TendersPrint(ByVal pSale As Sale)
         Dim printLn As String
-        Dim containsTip As Boolean = False
         Dim tipAmount As Decimal
         ' A Tip tender prints its own amount. That amount is then added to every later non-zero
         ' tender, so tenders listed before the tip show only their own amount. Zero-amount tenders
@@ -1121,8 +1120,8 @@ Public Class OposPrinter
     ''' The ID is compared as text with each ITMtype value's number, so "05" matches nothing. Any
     ''' other ID, Nothing included, comes back exactly as given.
     ''' </summary>
-    Private Function CorrectSL(ByVal p1 As String) As String
-        Select Case p1
+    Private Function CorrectSL(ByVal invID As String) As String
+        Select Case invID
             Case CStr(LineItem.ITMtype.DP)
                 Return "~DPOUT"
             Case CStr(LineItem.ITMtype.None)
@@ -1148,7 +1147,7 @@ Public Class OposPrinter
             Case CStr(LineItem.ITMtype.RoALtax)
                 Return "~ROALTX"
             Case Else
-                Return p1
+                Return invID
         End Select
 
     End Function

@@ -975,7 +975,7 @@ Namespace Model.Domain
             ' This is set once the sale's HoldReference is printed in place of the description,
             ' and nothing in the loop clears it. From then on the price column shows the line
             ' total and the tax flag is left out.
-            Dim HEY As Boolean = False
+            Dim holdReferencePrinted As Boolean = False
 
             'Print section
             Dim StartLine As Int32 = 0
@@ -1012,7 +1012,7 @@ Namespace Model.Domain
                         If currsale.HoldReference IsNot Nothing Then
                             If Not currsale.HoldReference.StartsWith("Internal") Then
                                 gfx.DrawString(currsale.HoldReference, oFont, XBrushes.Black, rectDsc, XStringFormats.TopLeft)
-                                HEY = True
+                                holdReferencePrinted = True
                             Else
                                 gfx.DrawString(line.Description, oFont, XBrushes.Black, rectDsc, XStringFormats.TopLeft)
                             End If
@@ -1030,7 +1030,7 @@ Namespace Model.Domain
                         End If
 
                         tf.Alignment = XParagraphAlignment.Right
-                        If HEY Or Not Configuration.StoreSettings.getInstance.PrintDiscountDetails Then
+                        If holdReferencePrinted Or Not Configuration.StoreSettings.getInstance.PrintDiscountDetails Then
                             gfx.DrawString(line.LineTotal.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance.Main.currencyCode)), oFont, XBrushes.Black, rectThw, XStringFormats.TopLeft)
                         Else
                             ' With discount details on, a changed price takes two rows. The list
@@ -1057,7 +1057,7 @@ Namespace Model.Domain
                             End If
                         End If
 
-                        If Not HEY Then
+                        If Not holdReferencePrinted Then
                             If Not line.LineTax > 0 Then
                                 ' N marks a line whose tax is not positive.
                                 gfx.DrawString("N", oFont, XBrushes.Black, rectTax, XStringFormats.TopLeft)

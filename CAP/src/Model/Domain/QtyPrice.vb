@@ -62,7 +62,6 @@ Public Class QtyPrice
                     Next
                     ' The promotion applies only once the qualifying units reach the record's Qty.
                     If chkQty >= qtyPriceRec.Qty Then
-                        Dim ExtPrice As Decimal = 0
 
                         'Select best Qty
                         If qtyPriceRec.Type = "U" Then

@@ -121,11 +121,11 @@ Public Class Sale
     ''' </summary>
     Public Shared Function Copy(value As Sale) As Sale
         ' Copy object.
-        Dim AA As New Sale
-        AA = DirectCast(value.MemberwiseClone, Sale)
+        Dim clone As New Sale
+        clone = DirectCast(value.MemberwiseClone, Sale)
 
         ' Now change value-holding properties.
-        With AA
+        With clone
 
             If value.lstLineItems IsNot Nothing Then
                 Dim TempList As New List(Of LineItem)
@@ -179,7 +179,7 @@ Public Class Sale
 
 
         End With
-        Return AA
+        Return clone
     End Function
 
     ''' <summary>
@@ -283,7 +283,7 @@ Public Class Sale
 
         Dim oneSort As FoodStampSort
 
-        Dim Sale As Sale = CurrentSale()
+        CurrentSale()
 
         For Each LineItem As LineItem In lstLineItems
             If LineItem.FoodStamp Then
@@ -544,7 +544,6 @@ printSale:
         Dim NDX As Integer
         Dim pSale As Sale = CurrentSale()
         Dim NewSL As String = pSale.lstLineItems(piLineNum).SL
-        Dim NewID As String = pSale.lstLineItems(piLineNum).InventoryUID
         Dim NewFact As Char = pSale.lstLineItems(piLineNum).PriceFactor
         ' LastQtyChange is old minus new, e.g. 5 changed to 2 gives 3.
         pSale.LastQtyChange = pSale.lstLineItems(piLineNum).Qty - pdQty
@@ -1458,7 +1457,6 @@ printSale:
         If piLineNum > -1 Then
             Exceptions.Void(pSale.lstLineItems(piLineNum))
             Dim NewSL As String = pSale.lstLineItems(piLineNum).SL
-            Dim NewID As String = pSale.lstLineItems(piLineNum).InventoryUID
             Dim NewFact As Char = pSale.lstLineItems(piLineNum).PriceFactor
             Dim pDiscounts As New Discounts(pSale.lstLineItems, pSale.Customer)
 

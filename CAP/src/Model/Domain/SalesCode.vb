@@ -92,8 +92,6 @@ Public Class SalesCode
         'Purpose: Login a SalesCode.
 
         mSalesCode = CurrentUser()
-        Dim sLineEntryItem As String = ""
-        Dim sTranType As String = ""
 
         Dim lstConditions As New List(Of DBCondition)
         Dim oSearchCondition As New DBCondition("SalesCode", "=", psSalesCode, "Where")
@@ -133,8 +131,6 @@ Public Class SalesCode
         'Purpose: Login an override Salescode.
 
         mOverrideSalesCode = New SalesCode
-        Dim sLineEntryItem As String = ""
-        Dim sTranType As String = ""
 
         Dim lstConditions As New List(Of DBCondition)
         Dim oSearchCondition As New DBCondition("SalesCode", "=", psSalesCode, "Where")

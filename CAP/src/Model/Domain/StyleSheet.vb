@@ -58,9 +58,9 @@ Partial Public Class StyleSheet
     ''' This is private, so instances come only from getInstance and ReLoad. If no definition is
     ''' passed, a default XMLStyleSheet is built instead.
     ''' </summary>
-    Private Sub New(Optional ByRef a As CAP.PresentationModel.StyleSheet.XMLStyleSheet = Nothing)
+    Private Sub New(Optional ByRef xmlSheet As CAP.PresentationModel.StyleSheet.XMLStyleSheet = Nothing)
         Dim value As CAP.PresentationModel.StyleSheet.XMLStyleSheet
-        If (a Is Nothing) Then value = New CAP.PresentationModel.StyleSheet.XMLStyleSheet Else value = a
+        If (xmlSheet Is Nothing) Then value = New CAP.PresentationModel.StyleSheet.XMLStyleSheet Else value = xmlSheet
         ' The data path is read again on every construction, so a reload picks up a changed
         ' setting.
         Dim dataPath = Configuration.DatabaseSettings.GetDatabaseSetting.DataPath()
@@ -155,10 +155,10 @@ Partial Public Class StyleSheet
         Return objSingleton
     End Function
 
-    Public Shared Sub ReLoad(ByRef a As CAP.PresentationModel.StyleSheet.XMLStyleSheet)
+    Public Shared Sub ReLoad(ByRef xmlSheet As CAP.PresentationModel.StyleSheet.XMLStyleSheet)
         ' The whole instance is replaced outside the lock. Any reference fetched earlier from
         ' getInstance keeps the previous styles until it is fetched again.
-        objSingleton = New StyleSheet(a)
+        objSingleton = New StyleSheet(xmlSheet)
     End Sub
 
 End Class

@@ -34,8 +34,7 @@ Public Class Tax
 
         'Purpose: Copy value.
 
-        Dim oTax As Tax = value.MemberwiseClone
-        Return oTax
+        Return value.MemberwiseClone
 
     End Function
 

@@ -62,9 +62,7 @@ Public Class Tender
     ''' whose changes do not reach the original.
     ''' </summary>
     Public Shared Function Copy(ByVal value As Tender) As Tender
-        Dim lTender As Tender
-        lTender = value.MemberwiseClone
-        Return lTender
+        Return value.MemberwiseClone
     End Function
 
     ''' <summary>

@@ -31,9 +31,7 @@ Public Class WebOrder
     ''' so a yyyyMMdd value becomes MM/dd/yyyy. Shorter input throws IndexOutOfRangeException.
     ''' </summary>
     Private Function correctDate(ByVal sdate As String) As String
-        Dim date1 As String
-        date1 = sdate(4) & sdate(5) & "/" & sdate(6) & sdate(7) & "/" & sdate(0) & sdate(1) & sdate(2) & sdate(3)
-        Return date1
+        Return sdate(4) & sdate(5) & "/" & sdate(6) & sdate(7) & "/" & sdate(0) & sdate(1) & sdate(2) & sdate(3)
     End Function
 
     ''' <summary>
@@ -42,7 +40,6 @@ Public Class WebOrder
     ''' </summary>
     Public Shared Function GetWOrder() As List(Of WebOrder)
         Dim mCondition As List(Of DBCondition) = New List(Of DBCondition)
-        Dim lSale As DBSale = New DBSale
         Dim SaleList As List(Of DBSale) = New List(Of DBSale)
         Dim Orderlist As List(Of WebOrder) = New List(Of WebOrder)
         Dim i As Integer

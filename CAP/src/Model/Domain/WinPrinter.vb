@@ -185,7 +185,7 @@ Namespace Model.Domain
         ''' give a factor of 840 / 600 = 1.4, so 140, 280 and 420. Rounding each column with CInt
         ''' can leave the total a unit or two off.
         ''' </summary>
-        Private Function FindBestW(ByRef header As List(Of String), ByRef something As List(Of Object), ByRef e As System.Drawing.Printing.PrintPageEventArgs) As List(Of Integer)
+        Private Function FindBestW(ByRef header As List(Of String), ByRef rows As List(Of Object), ByRef e As System.Drawing.Printing.PrintPageEventArgs) As List(Of Integer)
 
             ' Columns are matched by position. SalesHistory rows need at least 9 headers,
             ' AccountHistory 6 and Suspend 5, or nCol(i) is out of range.
@@ -198,7 +198,7 @@ Namespace Model.Domain
             Next
 
             'Check Items agenst Headers and get best Length
-            For Each item As Object In something
+            For Each item As Object In rows
                 If TypeOf (item) Is SalesHistory Then
 
                     Dim Temp As Integer
@@ -626,7 +626,6 @@ Namespace Model.Domain
 
                     If TypeOf (jTemp) Is Suspend Then
                         Dim iPrint As Integer = 0
-                        Dim NormalPrice As Boolean = True
 
                         frmt.Alignment = StringAlignment.Far
                         DrawSquareText(x, y, iCol(iPrint), yh, jTemp.Reference, frmt, True, e)
@@ -2074,9 +2073,9 @@ Namespace Model.Domain
             If num = 0 Then
                 ' These size calls also leave oFont set to the regular base font, and the
                 ' measurements below use that font.
-                y = CInt(SoldBySize(e) + MessageSize(e))
+                y = SoldBySize(e) + MessageSize(e)
             ElseIf num = 1 Then
-                y = CInt(PreparedBySize(e) + MessageQuoSize(e))
+                y = PreparedBySize(e) + MessageQuoSize(e)
             End If
 
 
@@ -2843,9 +2842,9 @@ Exit_If:
             ' Adjust Loc Based on MEssage and Sold BY
             Dim y As Integer
             If num = 0 Then
-                y = CInt(SoldBySize(e) + MessageSize(e))
+                y = SoldBySize(e) + MessageSize(e)
             ElseIf num = 1 Then
-                y = CInt(PreparedBySize(e) + MessageQuoSize(e))
+                y = PreparedBySize(e) + MessageQuoSize(e)
             End If
 
 

@@ -5,8 +5,7 @@ Namespace PresentationModel.StyleSheet
 ''' </summary>
 Public Class XMLPharser
     Public Function getNodeList(ByVal FUllXML As System.Xml.XmlDocument, ByVal XMLLevel As String) As XmlNodeList
-        Dim xmlN As System.Xml.XmlNodeList = FUllXML.SelectNodes(XMLLevel)
-        Return xmlN
+        Return FUllXML.SelectNodes(XMLLevel)
     End Function
     Public Function getString(ByRef FullXML As XmlDocument, ByRef XMLLevel As String) As String
         Dim ans As String = ""

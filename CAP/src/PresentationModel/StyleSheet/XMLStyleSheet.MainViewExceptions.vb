@@ -19,7 +19,6 @@ Namespace PresentationModel.StyleSheet
                     Public Sub New(ByRef FullXML As System.Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
 
                         Dim _XMLLevel As String
-                        Dim XMLParser As New XMLPharser
 
                         ' _XMLLevel is reused for every button, so each constructor call must come
                         ' right after its own path assignment. Every button in this set gets the
@@ -72,7 +71,6 @@ Namespace PresentationModel.StyleSheet
                 Public Sub New(ByRef FullXML As System.Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
 
                     Dim _XMLLevel As String
-                    Dim XMLPharser As New XMLPharser
 
 
                     _XMLLevel = XMLLevel + "/Item"
@@ -109,7 +107,6 @@ Namespace PresentationModel.StyleSheet
                     Public Sub New(ByRef FullXML As System.Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
 
                         Dim _XMLLevel As String
-                        Dim XMLParser As New XMLPharser
 
                         _XMLLevel = XMLLevel + "/Void"
                         Void = New ButtonTemplate(FullXML, _XMLLevel, Directory)
@@ -166,7 +163,6 @@ Namespace PresentationModel.StyleSheet
                     Public Sub New(ByRef FullXML As System.Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
 
                         Dim _XMLLevel As String
-                        Dim XMLParser As New XMLPharser
 
                         _XMLLevel = XMLLevel + "/Cancel"
                         Cancel = New ButtonTemplate(FullXML, _XMLLevel, Directory)
@@ -211,7 +207,6 @@ Namespace PresentationModel.StyleSheet
                     Public Sub New(ByRef FullXML As System.Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
 
                         Dim _XMLLevel As String
-                        Dim XMLParser As New XMLPharser
 
                         _XMLLevel = XMLLevel + "/Reprint"
                         Reprint = New ButtonTemplate(FullXML, _XMLLevel, Directory)
@@ -246,7 +241,6 @@ Namespace PresentationModel.StyleSheet
                 Public Sub New(ByRef FullXML As System.Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
 
                     Dim _XMLLevel As String
-                    Dim XMLParser As New XMLPharser
 
                     ' All top-button element names are lowercase, and the sheet must match them
                     ' exactly. For example, an XMLLevel of "A/B" reads "A/B/item".

@@ -13,7 +13,6 @@ Partial Public Class XMLStyleSheet
             ''' </summary>
             Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                 Dim tmp As String
-                Dim xmlparse As New XMLPharser()
                 tmp = XMLLevel + "/Remark1"
                 Remark1 = New ButtonTemplate(FullXML, tmp, Directory)
 
@@ -73,7 +72,6 @@ Partial Public Class XMLStyleSheet
 
             Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                 Dim tmp As String
-                Dim xmlparse As New XMLPharser()
 
                 ' The paths use lowercase names such as "one" and "five". Capitalising them in the
                 ' stylesheet would send a different path to ButtonTemplate.
@@ -121,7 +119,6 @@ Partial Public Class XMLStyleSheet
             Dim Level As String
             Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                 Dim tmp As String
-                Dim xmlparse As New XMLPharser()
                 XML = FullXML
                 Level = XMLLevel
                 tmp = XMLLevel + "/all"
@@ -174,7 +171,6 @@ Partial Public Class XMLStyleSheet
             Dim Level As String
             Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                 Dim tmp As String
-                Dim xmlparse As New XMLPharser()
                 XML = FullXML
                 Level = XMLLevel
                 tmp = XMLLevel + "/a"
@@ -213,7 +209,6 @@ Partial Public Class XMLStyleSheet
             Public Property credit As ButtonTemplate
             Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                 Dim tmp As String
-                Dim xmlparse As New XMLPharser()
                 ' "all" is resolved relative to this level, so it is separate from the hotkey
                 ' "all" button under another level.
                 tmp = XMLLevel + "/all"
@@ -238,7 +233,6 @@ Partial Public Class XMLStyleSheet
             ''' </summary>
             Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                 Dim tmp As String
-                Dim xmlparse As New XMLPharser()
 
                 ' The set node names are lowercase, while the button names inside each set are
                 ' capitalised.
@@ -272,7 +266,6 @@ Partial Public Class XMLStyleSheet
                 Public Property Config As ButtonTemplate
                 Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                     Dim tmp As String
-                    Dim xmlparse As New XMLPharser()
 
                     tmp = XMLLevel + "/Quote"
                     Quote = New ButtonTemplate(FullXML, tmp, Directory)
@@ -319,7 +312,6 @@ Partial Public Class XMLStyleSheet
                 Public Property WorkOrder As ButtonTemplate
                 Sub New(ByRef FullXML As Xml.XmlDocument, ByVal XMLLevel As String, ByVal Directory As String)
                     Dim tmp As String
-                    Dim xmlparse As New XMLPharser()
 
                     tmp = XMLLevel + "/ShipTo"
                     ShipTo = New ButtonTemplate(FullXML, tmp, Directory)
