@@ -109,8 +109,8 @@ Public Class DBSale
         DBCondition = New DBCondition("SaleID", "=", SalesID, "Where")
 
         DBConditions.Add(DBCondition)
-        Dim TE As DBSale
-        TE = Load(DBConditions)
+        Dim storedSale As DBSale
+        storedSale = Load(DBConditions)
 
         Dim BQueryCreated As Boolean = False
         Dim Query As String = ""
@@ -123,7 +123,7 @@ Public Class DBSale
         Dim oCon As OleDbConnection = DBMgr.getDBConnection.DBConnection
         If InDatabaseStatus = RecordInDatabaseStatus.RecordNotInDatabase Then
             DBConditions.Clear()
-            BQueryCreated = TE.bGetQuery(DBSale.DBName, DBConditions, Query, "Insert")
+            BQueryCreated = storedSale.bGetQuery(DBSale.DBName, DBConditions, Query, "Insert")
             'Now we got to get the new SaleID.
             Dim _Query = "SELECT MAX(SALEID) + 1 AS SaleID, MAX(Invoice) + 1 AS Invoice From SALESHEAD" & Configuration.Common.Instance.StoreNumber & " WITH (nolock)"
             Dim oCmd = New OleDbCommand(_Query, oCon)
@@ -136,7 +136,7 @@ Public Class DBSale
                 End While
             End If
         Else
-            BQueryCreated = TE.bGetQuery(DBSale.DBName, DBConditions, Query, "Update")
+            BQueryCreated = storedSale.bGetQuery(DBSale.DBName, DBConditions, Query, "Update")
         End If
         If BQueryCreated Then
             If Description = "Empty" Then

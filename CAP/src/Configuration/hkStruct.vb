@@ -320,8 +320,8 @@ Public Class HKS
         ' groups are unchanged.
         If ALHKG.Count < 4 Then
             For num As Integer = ALHKG.Count To 3
-                Dim HKtest As New HKG
-                ALHKG.Add(HKtest)
+                Dim emptyGroup As New HKG
+                ALHKG.Add(emptyGroup)
 
             Next
         End If
