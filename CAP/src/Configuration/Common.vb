@@ -5,6 +5,7 @@ Namespace Configuration
 ''' </summary>
 Public Class Common
     Private Shared mCommon As Common
+    Private mLoadFailed As Boolean
     Public Property Phone As String
     Public Property OrderOfLookup As Char
     Public Property TaxRate As List(Of Double)
@@ -106,6 +107,7 @@ Public Class Common
                 Case Else
             End Select
         Catch ex As Exception
+            mLoadFailed = True
             MsgBox("Error in Common New: " & ex.Message)
         End Try
         Try
@@ -129,9 +131,9 @@ Public Class Common
         If mCommon Is Nothing Then
             mCommon = New Common
         Else
-            ' Only a single-space lookup order triggers a rebuild. While the database holds a
-            ' space, every call reads the database again.
-            If mCommon.OrderOfLookup = " " Then
+            ' A single-space lookup order, or a failed load of the main record, triggers a rebuild.
+            ' While the database holds a space, every call reads the database again.
+            If mCommon.OrderOfLookup = " " OrElse mCommon.mLoadFailed Then
                 mCommon = New Common
             End If
         End If
