@@ -49,19 +49,23 @@ Public Class Country
             If System.IO.File.Exists(dbLoc) Then
                 Dim sr As System.IO.StreamReader
                 sr = System.IO.File.OpenText(dbLoc)
-                Found = False
-                Dim line As String
-                Do
-                    line = sr.ReadLine
-                    If Not line Is Nothing Then
-                        ' GetValues reads further lines from the same reader, so this loop resumes
-                        ' after them. True means the country's block was read up to the next
-                        ' "[Country]" header, and the scan stops.
-                        If GetValues(line, sr) Then
-                            Exit Do
+                Try
+                    Found = False
+                    Dim line As String
+                    Do
+                        line = sr.ReadLine
+                        If Not line Is Nothing Then
+                            ' GetValues reads further lines from the same reader, so this loop resumes
+                            ' after them. True means the country's block was read up to the next
+                            ' "[Country]" header, and the scan stops.
+                            If GetValues(line, sr) Then
+                                Exit Do
+                            End If
                         End If
-                    End If
-                Loop While Not line Is Nothing
+                    Loop While Not line Is Nothing
+                Finally
+                    sr.Close()
+                End Try
             End If
         Catch ex As Exception
             MsgBox("Error in Country New: " & ex.Message)
