@@ -36,6 +36,7 @@ Public Class Registration
         State = lINI.getvalue(lHeader, "State", "")
         ZipCode = lINI.getvalue(lHeader, "ZipCode", "")
         Country = lINI.getvalue(lHeader, "Country", "")
+        Web = lINI.getvalue(lHeader, "Web", "")
         stations = lINI.getvalue(lHeader, "Stations", "")
     End Sub
     ''' <summary>
