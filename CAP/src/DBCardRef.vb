@@ -67,7 +67,7 @@ Public Class DBCardRef
            Dim sqlCmd As System.Data.OleDb.OleDbCommand
            Dim sqlConn As System.Data.OleDb.OleDbConnection = Data.DBMgr.getDBConnection.DBConnection
 
-           If InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordNotInDatabase Then
+           If cnt.InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordNotInDatabase Then
                lstDBCondition.Clear()
                bQueryGenerated = cnt.bGetQuery(DBName, lstDBCondition, sqlText, "Insert")
            Else
