@@ -61,7 +61,7 @@ Public Class DBCashDrop
         Dim ocmdRequest As OleDbCommand
         Dim oconPOS As OleDbConnection = Data.DBMgr.getDBConnection().DBConnection
 
-        If InDatabaseStatus = DBCashDrop.RecordInDatabaseStatus.RecordNotInDatabase Then
+        If DBChk.InDatabaseStatus = DBCashDrop.RecordInDatabaseStatus.RecordNotInDatabase Then
             oLstDBc.Clear()
             bSuccess = DBChk.bGetQuery(DBName, oLstDBc, sCommand, "Insert")
         Else
