@@ -139,6 +139,7 @@ Public Class DBHoldHeader
                     HoldUID = HoldUID + 1
                     Reference = Trim(Reference) & HoldUID
                 End If
+                reader.Close()
             End If
             lstDBCondition.Clear()
             pResult = pDBTable.bGetQuery(DBName, lstDBCondition, SQL, "Insert")

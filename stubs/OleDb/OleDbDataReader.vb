@@ -48,7 +48,10 @@ Namespace Global.System.Data.OleDb
             Return If(m.Success, Integer.Parse(m.Groups(1).Value), 0)
         End Function
 
+        Private mClosed As Boolean
+
         Public Function Read() As Boolean
+            If mClosed Then Throw New InvalidOperationException("Invalid attempt to call Read when reader is closed.")
             If mRow < mRows.Count Then mRow += 1
             Return mRow < mRows.Count
         End Function
@@ -61,6 +64,11 @@ Namespace Global.System.Data.OleDb
                 Return mRows(mRow)(ordinal)
             End Get
         End Property
+
+        Public Sub Close()
+            mClosed = True
+            mRows.Clear()
+        End Sub
 
     End Class
 
