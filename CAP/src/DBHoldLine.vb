@@ -101,6 +101,7 @@ Public Class DBHoldLine
                         HoldUID = HoldUID + 1
                     End If
                 End If
+                lCustReader.Close()
             End If
             lDBConditionList.Clear()
             IsOK = lDBTemp.bGetQuery(DBName, lDBConditionList, lQuery, "Insert")
