@@ -18,13 +18,13 @@ Public Class DBMatrixItem
     End Sub
     Public Sub Initalize(ByVal reader As OleDb.OleDbDataReader)
 
-        ' Each value is converted implicitly from Object, so a DBNull column throws
-        ' InvalidCastException instead of loading a default.
+        ' Numeric values are converted implicitly from Object, so a DBNull numeric column throws
+        ' InvalidCastException; a DBNull axis value loads as an empty string.
         InvUID = reader.Item("InvUID")
         MatrixGroupUID = reader.Item("MatrixGroupUID")
-        xAxisValuse = reader.Item("xAxisValuse")
-        yAxisValuse = reader.Item("yAxisValuse")
-        zAxisValuse = reader.Item("zAxisValuse")
+        xAxisValuse = Convert.ToString(reader.Item("xAxisValuse"))
+        yAxisValuse = Convert.ToString(reader.Item("yAxisValuse"))
+        zAxisValuse = Convert.ToString(reader.Item("zAxisValuse"))
         ' Column lookup by name falls back to a case-insensitive match, so the mixed casing still
         ' finds the position columns.
         xPos = reader.Item("xpos")
