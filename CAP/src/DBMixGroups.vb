@@ -66,12 +66,14 @@ Public Class DBMixGroups
         If dbRetClass.Label = "Empty" Or dbRetClass.MixGroupUID = 0 Then
             lDBConditionList.Clear()
             ret = dbRetClass.bGetQuery(DBName, lDBConditionList, strQuery, "Insert")
-            Dim LLastIDstrQuery As String = "SELECT MAX(SALEID) + 1 AS MixGroupUID From MixGroups WITH (nolock)"
+            Dim LLastIDstrQuery As String = "SELECT MAX(MixGroupUID) + 1 AS MixGroupUID From MixGroups WITH (nolock)"
             Dim LLastIDCmd As New OleDb.OleDbCommand(LLastIDstrQuery, lDBConnection)
             Dim LLastIDlstRConn As OleDb.OleDbDataReader = LLastIDCmd.ExecuteReader()
             If LLastIDlstRConn.Read Then
                 Me.MixGroupUID = LLastIDlstRConn.Item("MixGroupUID")
             End If
+            LLastIDlstRConn.Close()
+            LLastIDCmd.Dispose()
         Else
             lDBConditionList.Clear()
             ldbCon = New DBCondition("MixGroupUID", "=", Me.MixGroupUID, "Where")

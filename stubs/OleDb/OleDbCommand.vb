@@ -6,6 +6,7 @@ Imports Mono.Data.Sqlite
 Namespace Global.System.Data.OleDb
 
     Public NotInheritable Class OleDbCommand
+        Implements IDisposable
 
         Private ReadOnly mText As String
         Private ReadOnly mConnection As OleDbConnection
@@ -28,7 +29,7 @@ Namespace Global.System.Data.OleDb
             Return CInt(Run("ExecuteNonQuery", Function(command) command.ExecuteNonQuery()))
         End Function
 
-        ''' <summary>The rows are read at once: CAP never closes its readers, and an open SQLite statement would hold
+        ''' <summary>The rows are read at once: CAP does not close all its readers, and an open SQLite statement would hold
         ''' the file (a backup or restore, or a later write, would wait on it).</summary>
         Public Function ExecuteReader() As OleDbDataReader
             Return DirectCast(Run("ExecuteReader", Function(command)
@@ -37,6 +38,10 @@ Namespace Global.System.Data.OleDb
                                                        End Using
                                                    End Function), OleDbDataReader)
         End Function
+
+        ''' <summary>Nothing to release: each run opens and disposes its own SQLite command.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
 
         Private Function Run(method As String, action As Func(Of SqliteCommand, Object)) As Object
             If mConnection Is Nothing Then Throw New InvalidOperationException(method & ": Connection property has not been initialized.")
