@@ -55,7 +55,7 @@ Public Class DBNotes
             LNote2.FileCode = Me.FileCode
             Dim LLineNum As Integer = Me.LineNum
             LLineNum = LLineNum + 1
-            Dim LStrLineNum As String = "000" & LLineNum.ToString
+            Dim LStrLineNum As String = LLineNum.ToString("0000")
             LNote2.LineNum = LStrLineNum
             LNote2.RefCode = Me.RefCode
             LNote2.Width = Me.Width
@@ -68,7 +68,7 @@ Public Class DBNotes
             LNextConditionList.Add(LdbCon)
             Dim LLineNum As Integer = Me.LineNum
             LLineNum = LLineNum + 1
-            Dim LStrLineNum As String = "000" & LLineNum.ToString
+            Dim LStrLineNum As String = LLineNum.ToString("0000")
             LdbCon = New DBCondition("LineNum", "=", LStrLineNum, "And")
             LNextConditionList.Add(LdbCon)
             Dim LNote3 As DBNotes = DBNotes.Load(LNextConditionList)
@@ -201,6 +201,7 @@ Public Class DBNotes
                 DBRetClass.Initalize(LDataReader)
                 dbRetList.Add(DBRetClass)
             End While
+            LDataReader.Close()
         End If
         If dbRetList.Count > 0 Then
             If dbRetList.Count > 1 Then
