@@ -104,6 +104,10 @@ Public Class DBPromoPrices
             lDBConditionList.Add(dbcondition)
             dbcondition = New DBCondition("groupID", "=", CStr(Me.group), "and")
             lDBConditionList.Add(dbcondition)
+            If Me.Dept = "" Then
+                dbcondition = New DBCondition("Invuid", "=", CStr(Me.InvUID), "and")
+                lDBConditionList.Add(dbcondition)
+            End If
             bQueried = DBLoad.bGetQuery(DBName, lDBConditionList, sQuery, "Update")
         End If
 
