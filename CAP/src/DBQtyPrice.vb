@@ -54,10 +54,11 @@ Public Class DBQtyPrice
         bQueried = DBLoad.bGetQuery(DBName, lstDBCondition, sQuery, "Update")
 
         If bQueried Then
-            sQuery = Replace(sQuery, "@SL", Me.SL)
-            sQuery = Replace(sQuery, "@Qty", CStr(Me.Qty))
-            sQuery = Replace(sQuery, "@Price", CStr(Me.Price))
-            sQuery = Replace(sQuery, "@QPType", CStr(Me.Type), , -1)
+            sQuery = DBTable.ReplaceLine(sQuery, "@SL", Me.SL)
+            sQuery = DBTable.ReplaceLine(sQuery, "@Qty", Me.Qty)
+            sQuery = DBTable.ReplaceLine(sQuery, "@Price", Me.Price)
+            sQuery = DBTable.ReplaceLine(sQuery, "@QPType", Me.Type)
+            sQuery = DBTable.ReplaceLine(sQuery, "@InvUID", Me.InvUID, True)
 
             Dim DBComm As New OleDbCommand(sQuery, DBMainConnector)
             DBComm.ExecuteNonQuery()
