@@ -104,9 +104,9 @@ Public MustInherit Class DBTable
     End Sub
     Public Sub Read(ByRef Value As Date, ByVal pReader As OleDbDataReader, ByVal Key As String)
         Try
-            Value = pReader(Key)
+            Value = If(IsDBNull(pReader(Key)), Nothing, pReader(Key))
             If Value = Nothing Then
-                Value = " "
+                Value = Date.MinValue
             End If
         Catch ex As Exception
             MsgBox("Error in DBTable Read assigning string " + Key + " to Date: " + ex.Message)
@@ -114,7 +114,7 @@ Public MustInherit Class DBTable
     End Sub
     Public Sub Read(ByRef Value As Integer, ByVal pReader As OleDbDataReader, ByVal Key As String)
         Try
-            Value = pReader(Key)
+            Value = If(IsDBNull(pReader(Key)), Nothing, pReader(Key))
             If Value = Nothing Then
                 Value = 0
             End If
@@ -138,7 +138,7 @@ Public MustInherit Class DBTable
     End Sub
     Public Sub Read(ByRef Value As Decimal, ByVal pReader As OleDbDataReader, ByVal Key As String)
         Try
-            Value = pReader(Key)
+            Value = If(IsDBNull(pReader(Key)), Nothing, pReader(Key))
             If Value = Nothing Then
                 Value = 0
             End If
@@ -148,7 +148,7 @@ Public MustInherit Class DBTable
     End Sub
     Public Sub Read(ByRef Value As Double, ByVal pReader As OleDbDataReader, ByVal Key As String)
         Try
-            Value = pReader(Key)
+            Value = If(IsDBNull(pReader(Key)), Nothing, pReader(Key))
             If Value = Nothing Then
                 Value = 0
             End If
@@ -158,7 +158,7 @@ Public MustInherit Class DBTable
     End Sub
     Public Sub Read(ByRef Value As Boolean, ByVal pReader As OleDbDataReader, ByVal Key As String)
         Try
-            Value = pReader(Key)
+            Value = If(IsDBNull(pReader(Key)), Nothing, pReader(Key))
             If Value = Nothing Then
                 Value = False
             End If
@@ -185,6 +185,8 @@ Public MustInherit Class DBTable
                 Else
                     lDB.InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordNotInDatabase
                 End If
+                reader.Close()
+                cmd.Dispose()
             Else
                 lDB.InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordNotInDatabase
             End If
@@ -215,6 +217,8 @@ Public MustInherit Class DBTable
                 lDB.Initalize(reader)
                 lstReturn.Add(lDB)
             End While
+            reader.Close()
+            cmd.Dispose()
         End If
 
         Return lstReturn
