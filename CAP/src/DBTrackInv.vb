@@ -77,7 +77,9 @@ Public Class DBTrackInv
                 sQuery = ReplaceLine(sQuery, "@StoreApply2", StoreApply2)
                 sQuery = ReplaceLine(sQuery, "@Spare", Spare, True)
                 oCommand = New OleDbCommand(sQuery, odb)
-                oCommand.ExecuteNonQuery()
+                Using oCommand
+                    oCommand.ExecuteNonQuery()
+                End Using
                 Return SaveResult.Success
             Else
                 ErrorHandlerContainer.ErrorHandler.ShowError("There was a problem with the Queries.xml", "Get Latest Update", ErrorType.Critical)
