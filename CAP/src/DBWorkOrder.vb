@@ -88,7 +88,9 @@ Public Class DBWorkOrder
             sQuery = ReplaceLine(sQuery, "@Description", Trim(Description))
             sQuery = ReplaceLine(sQuery, "@Status", Status, True)
             oCommand = New OleDbCommand(sQuery, odb)
-            oCommand.ExecuteNonQuery()
+            Using oCommand
+                oCommand.ExecuteNonQuery()
+            End Using
         End If
     End Sub
 
