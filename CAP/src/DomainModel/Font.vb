@@ -7,9 +7,8 @@ Public Class Font
 
     Public Sub New(sType As String, sSize As String, sColor As List(Of Integer), sEmphasis As List(Of String))
         Me.Type = sType
-        ' CShort rounds half to even, so "10.5" gives 10 and "11.5" gives 12, and non-numeric text
-        ' throws.
-        Me.Size = CShort(sSize)
+        ' CSng keeps the fractional part, so "10.5" gives 10.5, and non-numeric text throws.
+        Me.Size = CSng(sSize)
         Me.Color = sColor
         Me.Emphasis = sEmphasis
     End Sub
