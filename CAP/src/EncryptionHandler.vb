@@ -50,8 +50,8 @@ Public Class EncryptionHandler
         Dim bData() As Byte
 
         'Pass original string back if parameters omitted
-        If Len(Trim$(sText)) = 0 Or Len(Trim$(sKey)) = 0 Then
-            ' Unlike EncryptString, a key of only spaces counts as empty here, and the input comes
+        If Len(Trim$(sText)) = 0 Or Len(sKey) = 0 Then
+            ' As in EncryptString, only a zero-length key counts as empty here, and the input comes
             ' back unchanged.
             DecryptString = sText
             Exit Function
