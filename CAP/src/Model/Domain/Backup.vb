@@ -196,18 +196,19 @@ Public Class Backup
     End Sub
 
     Public Sub zip(ByVal ZipName As String, Optional ByVal Password As String = "")
-        Dim deviceZip As New Ionic.Zip.ZipFile(ZipName)
-        deviceZip.UseZip64WhenSaving = CType(-1, Zip64Option)
+        Using deviceZip As New Ionic.Zip.ZipFile(ZipName)
+            deviceZip.UseZip64WhenSaving = CType(-1, Zip64Option)
 
-        For Each s In mBackupList
-            ' Contains matches anywhere in the full path. The .bak is not excluded, so the
-            ' database backup goes into the archive.
-            If Not (s.Contains(".zip") Or s.Contains(".sdf") Or s.Contains(".ldf") Or s.Contains(".mdf") Or s.Contains("Convert9") Or s.Contains("Convert11")) Then
-                deviceZip.AddFile(s)
-            End If
-        Next
+            For Each s In mBackupList
+                ' Contains matches anywhere in the full path. The .bak is not excluded, so the
+                ' database backup goes into the archive.
+                If Not (s.Contains(".zip") Or s.Contains(".sdf") Or s.Contains(".ldf") Or s.Contains(".mdf") Or s.Contains("Convert9") Or s.Contains("Convert11")) Then
+                    deviceZip.AddFile(s)
+                End If
+            Next
 
-        deviceZip.Save(Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\" & ZipName)
+            deviceZip.Save(Configuration.DatabaseSettings.GetDatabaseSetting.DataPath & "\" & ZipName)
+        End Using
     End Sub
 
     ''' <summary>
