@@ -41,9 +41,11 @@ Namespace Model.Domain
         Private mAdditionalInformation As List(Of CustomerAdditionalInfo)
         Public Property AdditionalInformation As List(Of CustomerAdditionalInfo)
             Get
-                ' Every read reloads the list from the store by trimmed ARCode. This replaces any
-                ' list assigned through the setter and any edits made to a list returned earlier.
-                mAdditionalInformation = CustomerAdditionalInfo.LoadList(Trim(ARCode))
+                ' The list is loaded from the store by trimmed ARCode on the first read, unless one
+                ' was assigned through the setter. Later reads return the same list.
+                If mAdditionalInformation Is Nothing Then
+                    mAdditionalInformation = CustomerAdditionalInfo.LoadList(Trim(ARCode))
+                End If
                 If mAdditionalInformation Is Nothing Then
                     mAdditionalInformation = New List(Of CustomerAdditionalInfo)
                 End If
@@ -279,6 +281,11 @@ Namespace Model.Domain
 
             With tDBNames
                 .Business = Business
+                .Country = Country
+                .PriceLevel = PriceLevel
+                .Discount = Discount
+                .TaxCode = TaxCode
+                .Limit = Limit
                 .CellPhone = CellPhone
                 .Email = Email
                 .Fax = Fax
