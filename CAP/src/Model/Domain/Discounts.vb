@@ -140,7 +140,7 @@ Namespace Model.Domain
                 lLineItem.Order = lintOrder
                 lintOrder += 1
             Next
-            If Sale.CurrentSale.CurrentLine > lstLineItems.Count Then
+            If Sale.CurrentSale.CurrentLine >= 0 And Sale.CurrentSale.CurrentLine < lstLineItems.Count Then
                 lintLastLine = Sale.CurrentSale.CurrentLine
             Else
                 lintLastLine = lstLineItems.Count - 1
