@@ -73,6 +73,9 @@ Public Class Email
                 smtp.Send(mail)
             Catch ex As Exception
                 pIMainPOS.Warning = ex.Message
+            Finally
+                mail.Dispose()
+                smtp.Dispose()
             End Try
         End If
     End Sub
