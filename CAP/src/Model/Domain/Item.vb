@@ -30,8 +30,8 @@ Public Class Item
 #Region "Item Cache"
     ''' <summary>
     ''' Shared by every Item and keyed by the exact text the user entered, so one item reached by
-    ''' UPC and by SL gets two entries. Entries are never removed or refreshed here, so later
-    ''' lookups copy the values as first loaded, even after Save.
+    ''' UPC and by SL gets two entries. The whole cache is cleared by either Save, so later
+    ''' lookups load the values again after a change.
     ''' </summary>
     Private Shared Property ItemCache As Dictionary(Of String, DBInventory)
     '*********************************************************************************
@@ -84,8 +84,8 @@ Public Class Item
         UPC = ""
     End Sub
     ''' <summary>
-    ''' InvUID, VenCode, AllowDiscounts and FoodStamp are not copied here and keep their defaults,
-    ''' so Save on this instance looks up RecordNum 0.
+    ''' InvUID, VenCode, AllowDiscounts and FoodStamp are copied here as well, so Save on this
+    ''' instance looks up the item's own RecordNum.
     ''' </summary>
     Public Sub New(ByRef pDBInventory As DBInventory, ByRef pDBUPC As DBUPC)
         SL = pDBInventory.SL
@@ -115,6 +115,10 @@ Public Class Item
         ' A null barcode record gives an empty UPC rather than an exception.
         If pDBUPC Is Nothing Then UPC = "" Else UPC = pDBUPC.UPC
         PriceFactor = pDBInventory.PriceFactor
+        InvUID = pDBInventory.InvUID
+        VenCode = pDBInventory.VendorCode
+        AllowDiscounts = pDBInventory.AllowDiscounts
+        If pDBInventory.FoodStamp = "Y" Then FoodStamp = True Else FoodStamp = False
     End Sub
 #End Region
 
@@ -290,6 +294,7 @@ Public Class Item
         lDBInventory.LocBack = LocBack
         lDBInventory.Flags = Flags
         lDBInventory.Save()
+        ItemCache = Nothing
     End Sub
     Shared Sub Save(piInvUID As Integer, pdQuantityAdjustment As Double)
         Dim lstDBCondition As New List(Of DBCondition)
@@ -302,15 +307,16 @@ Public Class Item
         ' the sale. Otherwise the stock simply goes down, and it may go negative.
         If Trim(lDBInventory.LinkBreakPack) <> "" Then
             If lDBInventory.QuantityOnHand < pdQuantityAdjustment Then
-                ' The Double is passed to an Integer ByRef parameter, so the loop works on a
-                ' rounded whole count. For example, 1.5 becomes 2.
-                BreakPadLink(pdQuantityAdjustment, lDBInventory)
+                ' The loop works on a rounded whole count, for example 1.5 becomes 2. The value
+                ' passed is a copy, so pdQuantityAdjustment itself is not changed.
+                BreakPadLink(CInt(pdQuantityAdjustment), lDBInventory)
             End If
         End If
         ' The quantity is subtracted after any breaking. For example, on hand 2, sale 10, Pack 6:
         ' two packs are broken, giving 14, and then 4 is left.
         lDBInventory.QuantityOnHand -= pdQuantityAdjustment
         lDBInventory.Save()
+        ItemCache = Nothing
     End Sub
     ''''This will check if the child is smaller than the parent if it is then break and add
     Private Shared Sub BreakPadLink(ByRef qty As Integer, ByRef ldbInventory As DBInventory)
