@@ -63,7 +63,11 @@ Public Class LineItem
         Set(value As Decimal)
             mSalePrice = value
             LineTotal = mSalePrice * mQty
-            LineTax = LineTotal * TaxRate / 100
+            If CAP.Configuration.StoreSettings.getInstance.Country.TaxInPrice Then
+                LineTax = LineTotal - (LineTotal / (1 + (TaxRate / 100)))
+            Else
+                LineTax = LineTotal * TaxRate / 100
+            End If
             LineTax = Math.Round(LineTax, 4)
         End Set
     End Property
@@ -157,9 +161,9 @@ Public Class LineItem
         Qty = 0
         ' / on integers is floating division in VB, so 125 gives 1.25.
         SalePrice = cost / 100
-        LineTotal = cost / 100
         SellingSalesCode = SalesCode.CurrentUser
         SetTax("0")
+        LineTotal = cost / 100
     End Sub
     Public Sub New(ByVal psID As String, Optional Client As Customer = Nothing)
         ManualPrice = New Decimal
@@ -430,7 +434,7 @@ Public Class LineItem
         mPromoPrices.LineItemDiscounts(pItem, DiscountAmount, DiscountType, ListPrice, LineTotal)
         If CAP.Configuration.StoreSettings.getInstance.Country.TaxInPrice = False Then      'User Enter Sale Price only allow one discount at a time
             If pItem.Price2 > 0 Then
-                If (pItem.ListPrice - pItem.Price2) < SalePrice Then
+                If pItem.Price2 < SalePrice Then
                     SalePrice = pItem.Price2
                     DiscountAmount = (pItem.ListPrice - pItem.Price2)
                 End If
@@ -536,7 +540,7 @@ Public Class LineItem
                 .mSalePrice = tDBSale.ItemPrice
                 ' Reorders the stored yyyyMMdd text into MM/dd/yyyy before it is converted to a
                 ' Date.
-                .SaleDate = tDBSale.SaleDate.Substring(4, 2) & "/" & tDBSale.SaleDate.Substring(6, 2) & "/" & tDBSale.SaleDate.Substring(0, 4)
+                .SaleDate = Date.ParseExact(tDBSale.SaleDate.Substring(4, 2) & "/" & tDBSale.SaleDate.Substring(6, 2) & "/" & tDBSale.SaleDate.Substring(0, 4), "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
                 Load.Add(tLineItem)
                 tLineItem.Item = CAP.Model.Domain.Item.GetItemViaSL(tLineItem.SL)
 
@@ -682,7 +686,7 @@ Public Class LineItem
     End Sub
 #End Region
     Public Overrides Function GetHashCode() As Integer
-        Return SL
+        Return If(SL Is Nothing, 0, SL.GetHashCode())
     End Function
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         'Check for null values and compare run-time types.  

@@ -1050,7 +1050,7 @@ printSale:
 
         ' Cash rounding works on the cents of Total only. Example: Total 12.37 with RoundTo 5
         ' gives cents 37 and remainder 2; 2 is below 2.5, so the first branch runs with argument
-        ' (5 - 2) * -1 = -3. A remainder of 0 adds no line. UpdatePrices then runs so the logged
+        ' 2 * -1 = -2, giving 12.35. A remainder of 0 adds no line. UpdatePrices then runs so the logged
         ' and saved totals include the added line.
         If (StoreSettings.getInstance().Country.Round) Then
             roundedAmount = Total
@@ -1063,7 +1063,7 @@ printSale:
             roundedInt = roundedInt Mod roundedTo
             If roundedInt = 0 Then
             ElseIf roundedInt < roundedTo / 2 Then
-                lstLineItems.Add(New LineItem((roundedTo - roundedInt) * -1))
+                lstLineItems.Add(New LineItem(roundedInt * -1))
 
             Else
                 lstLineItems.Add(New LineItem(roundedTo - roundedInt))
