@@ -256,13 +256,12 @@ Public Class MixAndMatch
 
                             Dim countf As Integer = 0 ' counting the amount of free items already set
 
-                            ' The free-item check ignores PriceFactor, so lines already free in
-                            ' any group are counted.
+                            ' Only lines already free in this group are counted.
                             For Each line As LineItem In lstLineItems
                                 If line.PriceFactor = mixgroup.Code And Not line.AllowDiscounts = "N" Then
                                     buyqty += line.Qty
                                 End If
-                                If line.DiscountAmount = line.ListPrice And Not line.AllowDiscounts = "N" Then
+                                If line.PriceFactor = mixgroup.Code And line.DiscountAmount = line.ListPrice And Not line.AllowDiscounts = "N" Then
                                     countf += line.Qty
                                 End If
                             Next
@@ -318,9 +317,9 @@ Public Class MixAndMatch
                                             DiscountLine2disc.DiscountType = LineItem.DiscountTypeEnum.MM
                                             DiscountLine2disc.Qty = 0
                                             DiscountLine2disc.LineNum = line.LineNum
-                                            ' Runs until countFree drops below zero or the line is
+                                            ' Runs until countFree reaches zero or the line is
                                             ' empty, whichever comes first.
-                                            While countFree >= 0
+                                            While countFree > 0
                                                 line.Qty -= 1
                                                 countFree -= 1
                                                 DiscountLine2disc.Qty += 1
@@ -357,7 +356,7 @@ Public Class MixAndMatch
                                         DiscountLinedisc.Qty = 0
                                         DiscountLinedisc.LineNum = line.LineNum
 
-                                        While countFree >= 0
+                                        While countFree > 0
 
                                             line.Qty -= 1
                                             countFree -= 1
