@@ -55,7 +55,7 @@ Public Class PriceLevel
                         'Or set to exactly list price if it wouldn't exceed list price
                         If CAP.Configuration.StoreSettings.getInstance.AllowPLToExceedRetailPrice Then
                             If Sale.CurrentSale.Customer IsNot Nothing Then
-                                If pItem.ListPrice < pItem.ListPrice - (pItem.Cost + pItem.Cost * p.Amount / 100) Then
+                                If pItem.ListPrice > pItem.Cost + pItem.Cost * p.Amount / 100 Then
                                     lDiscount = pItem.ListPrice - (pItem.Cost + pItem.Cost * p.Amount / 100)
                                 End If
                             Else
@@ -91,7 +91,7 @@ Public Class PriceLevel
                         'Or set to exactly list price if it wouldn't exceed list price
                         If CAP.Configuration.StoreSettings.getInstance.AllowPLToExceedRetailPrice Then
                             If Sale.CurrentSale.Customer IsNot Nothing Then
-                                If pItem.ListPrice < pItem.ListPrice - (pItem.Cost + pItem.Cost * p.Amount / 100) Then
+                                If pItem.ListPrice > pItem.Cost + pItem.Cost * p.Amount / 100 Then
                                     lDiscount = pItem.ListPrice - (pItem.Cost + pItem.Cost * p.Amount / 100)
                                 End If
                             Else
