@@ -22,7 +22,7 @@ Namespace Model.Domain
             For Each item As DBPromoPrices In promo
                 details.Add(New PromoPriceDetail(item))
             Next
-            If details.Count > 1 Then
+            If details.Count > 0 Then
                 Return details
             Else
                 Return Nothing
@@ -36,7 +36,7 @@ Namespace Model.Domain
             For Each item As DBPromoPrices In promo
                 details.Add(New PromoPriceDetail(item))
             Next
-            If details.Count > 1 Then
+            If details.Count > 0 Then
                 Return details
             Else
                 Return Nothing
