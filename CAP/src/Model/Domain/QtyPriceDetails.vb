@@ -22,7 +22,7 @@ Namespace Model.Domain
             For Each item As DBQtyPrice In promo
                 details.Add(New QtyPriceDetails(item))
             Next
-            If details.Count > 1 Then
+            If details.Count > 0 Then
                 Return details
             Else
                 Return Nothing
