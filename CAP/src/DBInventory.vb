@@ -122,6 +122,7 @@ Public Class DBInventory : Inherits DBTable
             If reader.Read = True Then
                 InvUID = If(IsDBNull(reader("LastInvUID")), 11, reader("LastInvUID") + 1)
             End If
+            reader.Close()
             lstDBCondition.Clear()
             success = profileInv.bGetQuery(DBName, lstDBCondition, query, "Insert")
         Else

@@ -209,6 +209,7 @@ Public Class DBNames
                 Else
                     NameID = 1
                 End If
+                drNameID.Close()
 
                 Do
                     Dim condition As New List(Of DBCondition)

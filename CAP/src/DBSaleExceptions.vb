@@ -65,6 +65,7 @@ Public Class DBSaleExceptions
                 Dim cmd As New System.Data.OleDb.OleDbCommand(cmdText, sqlConn)
                 Dim reader As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader
                 If reader.Read Then ExceptID = If(IsDBNull(reader("LastExceptID")), 0, reader("LastExceptID")) + 1
+                reader.Close()
 
             Else
                 bQueryGenerated = cnt.bGetQuery("SaleExceptions", lstDBCondition, sqlText, "Update")

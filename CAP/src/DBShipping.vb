@@ -78,6 +78,7 @@ Public Class DBShipping
 			Else
 				ID = 1
 			End If
+			ReadQuery.Close()
 		Else
 			bQuery = DBShipping.bGetQuery(DBName, lstDBCondition, sQuery, "Update")
 		End If

@@ -135,6 +135,7 @@ Public Class DBSale
                     Invoice = "0" & Invoice
                 End While
             End If
+            oRs.Close()
         Else
             BQueryCreated = storedSale.bGetQuery(DBSale.DBName, DBConditions, Query, "Update")
         End If
