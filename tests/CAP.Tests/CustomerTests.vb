@@ -13,7 +13,7 @@ Public Class CustomerTests
     Public Sub NewCustomerIsSavedAndLoadedBackWithItsAddressAndCard()
         TestEnvironment.Execute("INSERT INTO AIDEF (DefinitionID, Description) VALUES (71, 'Card Number')")
         Dim c As New Customer With {.FirstName = "Cal", .LastName = "Cooper", .Business = "Cooper Co", .Street = "12 Elm St",
-                                    .City = "Springfield", .State = "IL", .Zip = "62701", .FreqBuyer = "Y"}
+                                    .City = "Springfield", .State = "IL", .Zip = "62701", .FreqBuyer = "Y", .Limit = 500D}
         c.SaveNew("walk-in")
         Assert.Contains(vbTab & c.ARCode & vbTab & "Cooper" & vbTab, File.ReadAllText(Path.Combine(TestEnvironment.DataPath, "NamesAdded.txt")))
         Dim ship As New Address With {.ARCode = c.ARCode, .FullName = "Cal Cooper", .Line1 = "9 Dock Rd", .Line2 = "Shelbyville, IL", .Line3 = "", .Line4 = ""}
@@ -30,6 +30,7 @@ Public Class CustomerTests
         Assert.DoesNotContain("4111", card)
         Assert.Equal("4111111111111111", DBCustomerAdditionalInfo.DecryptCard(card, back.ARCode, back.LastName, back.Business))
         Assert.NotNull(back.FrequentBuyerO)
+        Assert.Equal(500D, back.Limit)
         Assert.Equal("Pays by card", Trim(Notes.LoadCustomerNotes(c.ARCode).Text))
         Assert.Equal(c.ARCode, Customer.Load(c.CustomerID).ARCode)
     End Sub

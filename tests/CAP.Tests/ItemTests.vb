@@ -39,6 +39,8 @@ Public Class ItemTests
     <Fact>
     Public Sub APromotionHoldsWithOrWithoutACustomerThatHasNoPriceLevel()
         Assert.Equal(18D, New PromoPrices(20, "91000030", "PRM.000.001", Now).BestPrice)
+        Assert.Single(PromoPriceDetail.LoadList(81003))
+        ' SELL-C's second price, 19, is worse than the promotion and leaves it.
         Sale.ResetSale()
         Assert.Equal(18D, Sale.AddItem("SELL-C").SubTotal)
         Assert.Equal(18D, Sale.SetCustomerForSale("SELLNP").SubTotal)

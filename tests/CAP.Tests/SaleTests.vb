@@ -42,6 +42,7 @@ Public Class SaleTests
         Assert.Equal({1.6D, 0.4D, -0.4D}, lines.Select(Function(l) l.LineTax))
         Assert.Equal(stockA - 2, SellData.Stock(81001))
         Assert.Equal(stockB - 1, SellData.Stock(81002))
+        Assert.Equal(stockA - 2, New Item("SELL-A").QuanOH)
 
         Dim back = Sale.Load(s.Invoice)
         Assert.Equal({"9100001.0", "9100002.0", "~DISCNT"}, back.getModelLineItems.Select(Function(l) l.SL))
@@ -185,6 +186,7 @@ Friend Module SellData
             "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts) VALUES " &
             "('91000030', 'SELL-C', 'Saw', 20, 8, 100, 'A', 'PRM.000.001', 81003, 'Y'), ('91000050', 'SELL-O''K', 'Okra', 1, 0, 100, 'A', 'SEL.000.001', 81005, 'Y');" &
             "INSERT INTO PromoPrices (Dept, Store, SL, StartDate, EndDate, PriceChange, ChangeType, GroupID, InvUID) VALUES ('PRM.000.001', 1, '91000030', '2000-01-01', '2099-12-31', 2, 1, 0, 81003);" &
+            "UPDATE Invt1 SET Price2 = 19 WHERE RecordNum = 81003;" &
             "INSERT INTO Names (NameID, arcode, BUSINESS, LASTNAME, PRICELEVEL) VALUES (8101, 'SELLPL', 'Level One Co', 'Levy', '1'), (8102, 'SELLNP', 'Plain Co', 'Plain', '');" &
             "INSERT INTO PriceLevel (SL, ""Level"", Amount, Method) VALUES ('91000010', '1', 10, 3), ('91000020', '1', 10, 3);" &
             "INSERT INTO Invt1 (SL, ItemID, Description, Price, Cost, QtyOnHand, TaxCode, DeptCode, RecordNum, AllowDiscounts, PriceFactor, Notes) VALUES " &

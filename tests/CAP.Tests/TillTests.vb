@@ -77,6 +77,9 @@ Public Class TillTests
         note.Save()
         TestEnvironment.Execute("INSERT INTO Notes (FILECODE, REFCODE, LINENUM, NoteWIDTH, NoteTEXT) VALUES ('t', 'TLNOTE', '0003', 80, 'Ship to the back door')")
         Assert.Equal(text, Notes.LoadCustomerNotes("TLNOTE").Text)
+        Dim longText As String = String.Concat(Enumerable.Range(1, 1300).Select(Function(i) i.ToString("0000")))
+        Call New Notes("TLLONG", longText, "N"c).Save()
+        Assert.Equal(longText, Notes.LoadCustomerNotes("TLLONG").Text)
     End Sub
 
     <Fact>
