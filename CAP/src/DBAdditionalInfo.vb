@@ -26,8 +26,8 @@ Public Class DBAdditionalInfo
 
     Public Sub Initalize(ByVal poddrReader As OleDbDataReader)
         DefinitionID = poddrReader.Item("DefinitionID")
-        Description = If(IsDBNull(poddrReader.Item("Description")), Nothing, CStr(poddrReader.Item("Description")))
-        Spare = If(IsDBNull(poddrReader.Item("Spare")), Nothing, CStr(poddrReader.Item("Spare")))
+        Read(Description, poddrReader, "Description")
+        Read(Spare, poddrReader, "Spare")
     End Sub
 
     Public Shared Function LoadDefinitionID(ByVal Description As String) As Integer
