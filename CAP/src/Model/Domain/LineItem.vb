@@ -538,9 +538,8 @@ Public Class LineItem
                 .LineTotal = tDBSale.LineTotal
                 .ListPrice = tDBSale.InvtPrice
                 .mSalePrice = tDBSale.ItemPrice
-                ' Reorders the stored yyyyMMdd text into MM/dd/yyyy before it is converted to a
-                ' Date.
-                .SaleDate = Date.ParseExact(tDBSale.SaleDate.Substring(4, 2) & "/" & tDBSale.SaleDate.Substring(6, 2) & "/" & tDBSale.SaleDate.Substring(0, 4), "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
+                ' The stored date is yyyyMMdd text, read whatever the machine's culture.
+                .SaleDate = Date.ParseExact(tDBSale.SaleDate.Substring(0, 8), "yyyyMMdd", Globalization.CultureInfo.InvariantCulture)
                 Load.Add(tLineItem)
                 tLineItem.Item = CAP.Model.Domain.Item.GetItemViaSL(tLineItem.SL)
 
