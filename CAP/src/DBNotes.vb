@@ -84,13 +84,17 @@ Public Class DBNotes
             ret = lstNote.bGetQuery(DBName, LDBConditionList, lquery, "Update")
         End If
         If (ret) Then
-            lquery = DBTable.ReplaceLine(lquery, "@FILECODE", Me.FileCode, False)
-            lquery = DBTable.ReplaceLine(lquery, "@REFCODE", Me.RefCode, False)
-            lquery = DBTable.ReplaceLine(lquery, "@LINENUM", Me.LineNum, False)
-            lquery = DBTable.ReplaceLine(lquery, "@NoteWIDTH", Me.Width, False)
-            lquery = DBTable.ReplaceLine(lquery, "@NoteTEXT", Me.Text, True)
+            Dim lvalues As New List(Of Object)
+            lquery = DBTable.ReplaceParameter(lquery, "@FILECODE", Me.FileCode, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@REFCODE", Me.RefCode, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@LINENUM", Me.LineNum, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@NoteWIDTH", Me.Width, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@NoteTEXT", Me.Text, lvalues, True)
             Dim lcmd As System.Data.OleDb.OleDbCommand = New OleDb.OleDbCommand(lquery, lDBConnection)
             lcmd.CommandType = System.Data.CommandType.Text
+            For Each lvalue In lvalues
+                lcmd.Parameters.AddWithValue("?", lvalue)
+            Next
             lcmd.ExecuteNonQuery()
         End If
 
@@ -152,13 +156,17 @@ Public Class DBNotes
             ret = lstNote.bGetQuery(DBName, LDBConditionList, lquery, "Update")
         End If
         If (ret) Then
-            lquery = DBTable.ReplaceLine(lquery, "@FILECODE", Me.FileCode, False)
-            lquery = DBTable.ReplaceLine(lquery, "@REFCODE", Me.RefCode, False)
-            lquery = DBTable.ReplaceLine(lquery, "@LINENUM", Me.LineNum, False)
-            lquery = DBTable.ReplaceLine(lquery, "@NoteWIDTH", Me.Width, False)
-            lquery = DBTable.ReplaceLine(lquery, "@NoteTEXT", Me.Text, True)
+            Dim lvalues As New List(Of Object)
+            lquery = DBTable.ReplaceParameter(lquery, "@FILECODE", Me.FileCode, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@REFCODE", Me.RefCode, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@LINENUM", Me.LineNum, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@NoteWIDTH", Me.Width, lvalues, False)
+            lquery = DBTable.ReplaceParameter(lquery, "@NoteTEXT", Me.Text, lvalues, True)
             Dim lcmd As System.Data.OleDb.OleDbCommand = New OleDb.OleDbCommand(lquery, lDBConnection)
             lcmd.CommandType = System.Data.CommandType.Text
+            For Each lvalue In lvalues
+                lcmd.Parameters.AddWithValue("?", lvalue)
+            Next
             lcmd.ExecuteNonQuery()
         End If
     End Sub

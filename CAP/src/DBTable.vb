@@ -297,4 +297,15 @@ Public MustInherit Class DBTable
         End If
     End Function
 
+    ''' <summary>
+    ''' The parameter form of ReplaceLine: the first atLine placeholder becomes a ? and its value is
+    ''' added to values, so the values are bound in the order the placeholders are replaced. As in
+    ''' ReplaceLine, Nothing goes as "" and a control character as a space.
+    ''' </summary>
+    Shared Function ReplaceParameter(ByVal query As String, ByVal atLine As String, ByVal value As Object, ByVal values As List(Of Object), Optional ByVal last As Boolean = False) As String
+        If value Is Nothing OrElse (TypeOf value Is Char AndAlso Char.IsControl(CChar(value))) Then value = If(value Is Nothing, "", " ")
+        values.Add(If(TypeOf value Is Char, value.ToString, value))
+        Return Replace(query, atLine + If(last, "", ","), "?" + If(last, "", ","), 1, 1)
+    End Function
+
 End Class
