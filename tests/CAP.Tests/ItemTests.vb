@@ -56,6 +56,18 @@ Public Class ItemTests
         Assert.Equal(10D, Sale.AddItem("SELL-M1").SubTotal)
         Assert.Equal(15D, Sale.AddItem("SELL-M2").SubTotal)
         Sale.ResetSale()
+
+        ' Two for 8.00 before tax: each of two lines is brought to 4.32 with its 8% tax.
+        TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, TaxCode, DeptCode, RecordNum) VALUES ('91000090', 'SELL-K', 'Brush', 5, 'A', 'SEL.000.001', 81009), ('91000100', 'SELL-F', 'Rag', 5, 'A', 'SEL.000.001', 81010);" &
+            "INSERT INTO QPrice (SL, Qty, Price, QPType, InvUID) VALUES ('91000090', 2, 8, 'C', 81009), ('91000100', 2, 5, 'F', 81010)")
+        Dim brushes As New List(Of LineItem) From {New LineItem("SELL-K"), New LineItem("SELL-K")}
+        Assert.Equal({0.68D, 0.68D}, New QtyPrice(brushes).BestPrice("81009").Select(Function(l) l.DiscountAmount))
+        ' One free for every whole two of seven.
+        Dim rags As New LineItem("SELL-F") With {.Qty = 7, .LineNum = 0}
+        Call New QtyPrice(New List(Of LineItem) From {rags}).BestPrice("81010")
+        Assert.Equal(3D, Sale.CurrentSale.getModelLineItems.Single().Qty)
+        Assert.Equal(4D, rags.Qty)
+        Sale.ResetSale()
     End Sub
 
     <Fact>

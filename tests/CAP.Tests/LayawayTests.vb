@@ -57,10 +57,12 @@ Public Class LayawayTests
     <Fact>
     Public Sub ALayawayIsCancelledWithARefundOfWhatWasPaid()
         Park.NewSale("PK2")
-        Dim lay As New Layaway(New LayawayLoad().Reference, 20D)
+        Dim lay As New Layaway(New LayawayLoad().Reference, 10.8D)
         PayAtTill()
+        ' Half of the 21.60 is paid, so the payment equals what is still due.
+        Assert.Equal(10.8D, LayawayLine.GetActiveLayaways().Single(Function(l) l.Reference = lay.Reference).GetLayaway().AmountPaid)
         Assert.True(New Layaway(lay.Reference).Cancel())
-        Assert.Equal(-(20D - Configuration.LayawayConfiguration.Instance.CancelFee), Sale.CurrentSale.Total)
+        Assert.Equal(-(10.8D - Configuration.LayawayConfiguration.Instance.CancelFee), Sale.CurrentSale.Total)
         Assert.DoesNotContain(Layaway.GetActiveList(), Function(l) l.Reference = lay.Reference)
     End Sub
 End Class

@@ -134,6 +134,20 @@ Public Class SaleTests
         ' 10.05 x 8% = 0.804; TaxRound is not "Y", so it is not rounded up to 0.81.
         Assert.Equal(0.8D, Sale.CurrentSale.sTax)
         Sale.ResetSale()
+        ' A breakpoint of 7 taxes each 10.00 unit at 8% up to 7 and 5% above; the 5.00 item after
+        ' them is under it and taxed 8% in full: 1.12 + 0.30 + 0.40.
+        Dim common = CAP.Configuration.Common.Instance
+        Dim breakPoint = common.BreakPoint, rateAbove = common.TaxRateAbove
+        common.BreakPoint = 7D
+        common.TaxRateAbove = 5
+        Try
+            Sale.AddItem("SELL-A", 2)
+            Assert.Equal(1.82D, Sale.AddItem("SELL-B").sTax)
+        Finally
+            common.BreakPoint = breakPoint
+            common.TaxRateAbove = rateAbove
+            Sale.ResetSale()
+        End Try
     End Sub
 
     <Fact>

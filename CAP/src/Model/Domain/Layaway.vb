@@ -116,16 +116,14 @@ Public Class Layaway
     Public Sub New(ByVal pHold As Hold)
         Hold = pHold
         Payments = DomainModel.Hold.LayawayPayment.GetLayawayPayments(Reference)
-        ' AmountDue is Total minus the sum of every recorded payment.
+        ' AmountDue is Total minus the sum of every recorded payment, and AmountPaid that sum.
         AmountDue = Total
         For Each Payment In Payments
             AmountDue -= Payment.Amount
         Next
         AmountPaid = 0
         For Each payment In Payments
-            If payment.Subtotal <> AmountDue Then
-                AmountPaid = AmountPaid + payment.Amount
-            End If
+            AmountPaid = AmountPaid + payment.Amount
         Next
     End Sub
     ''' <summary>

@@ -140,12 +140,12 @@ Public Class QtyPrice
                             For Each Litem As LineItem In lstLineItems
                                 If Litem.InventoryUID = CDbl(InvUID) Then
 
-                                    ' Makes the record price include this line's tax so it can be
-                                    ' compared with SalePrice.
-                                    qtyPriceRec.Price = Item.AddTaxRate(Litem.TaxCode, qtyPriceRec.Price)
+                                    ' The record price with this line's tax, so it can be compared
+                                    ' with SalePrice. The record itself is left as it is.
+                                    Dim taxedPrice = Item.AddTaxRate(Litem.TaxCode, qtyPriceRec.Price)
 
-                                    If qtyPriceRec.Price / qtyPriceRec.Qty < Litem.SalePrice Then
-                                        Litem.DiscountAmount = Litem.ListPrice - (qtyPriceRec.Price / qtyPriceRec.Qty)
+                                    If taxedPrice / qtyPriceRec.Qty < Litem.SalePrice Then
+                                        Litem.DiscountAmount = Litem.ListPrice - (taxedPrice / qtyPriceRec.Qty)
                                         Litem.Description = Litem.Description
                                         Litem.DiscountType = LineItem.DiscountTypeEnum.Qty
 
@@ -180,9 +180,9 @@ Public Class QtyPrice
                                     Dim FreeItem As New LineItem(qtyPriceRec.SL, Nothing)
                                     FreeItem.DiscountAmount = ListPrice
                                     FreeItem.DiscountType = LineItem.DiscountTypeEnum.Qty
-                                    ' For example, 6 units with Qty 2 gives 3 free units. CInt
-                                    ' rounds a fractional quotient to the nearest even integer.
-                                    FreeItem.Qty = CInt(chkQty2 / qtyPriceRec.Qty)
+                                    ' For example, 6 units with Qty 2 gives 3 free units, and 7
+                                    ' units too: only whole bundles count.
+                                    FreeItem.Qty = CInt(Int(chkQty2 / qtyPriceRec.Qty))
                                     ' The free line is added to the current sale's lines, not to
                                     ' lstLineItems.
                                     FreeItem.LineNum = Sale.CurrentSale.getModelLineItems.Count

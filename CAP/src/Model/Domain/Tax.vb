@@ -105,7 +105,7 @@ Public Class Tax
                                     If lstCodes.Item(Z) = oLineItem.TaxCode Then
                                         lstDollars.Item(Z) = lstDollars.Item(Z) + oLineItem.SalePrice
                                         Exit For
-                                    Else
+                                    ElseIf Z = lstCodes.Count - 1 Then
                                         lstCodes.Add(oLineItem.TaxCode)
                                         lstDollars.Add(oLineItem.SalePrice)
                                     End If
@@ -180,6 +180,8 @@ Public Class Tax
                         If oCommon.BreakPoint < oItem.SalePrice Then
                             lBreakPointCt = 2
                             dBreakpointAmt = oCommon.BreakPoint * oItem.Qty
+                        Else
+                            lBreakPointCt = 1
                         End If
                     Else
                         lBreakPointCt = 1
@@ -189,7 +191,7 @@ Public Class Tax
                 End If
                 For y As Integer = 1 To lBreakPointCt
                     If y = 2 Then
-                        dBasis = oItem.SalePrice - dBreakpointAmt
+                        dBasis = oItem.SalePrice * oItem.Qty - dBreakpointAmt
                         nTaxRate = oCommon.TaxRateAbove
                     Else
                         If lBreakPointCt = 2 And y = 1 Then
