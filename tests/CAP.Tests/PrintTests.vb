@@ -169,6 +169,9 @@ Public Class PrintTests
         Assert.Contains("Green mug", jobs(2))
         Assert.DoesNotContain("$12.50", jobs(2))
         Assert.DoesNotContain("Subtotal", jobs(2))
+        ' With no printer set up nothing prints.
+        UsePrinter("", "")
+        Assert.True(PrinterFunctions.PrintGiftRec(saved))
     End Sub
 
     <Fact>
@@ -212,15 +215,24 @@ Public Class PrintTests
         Dim store = CAP.Configuration.StoreSettings.getInstance()
         Dim shipped As Object = setting.GetValue(store)
         setting.SetValue(store, "Yes")
+        Dim printer = CAP.Configuration.StationSettings.getInstance().Printer
+        Dim message As FieldInfo = printer.GetType().GetField("pDiscountMessage", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim style As Object = message.GetValue(printer)
+        message.SetValue(printer, "2"c)
         Try
             Dim current As Sale = TwoItemSale()
             Sale.SetCustomerForSale("PRACCT")
-            Dim charge As New OnAccount(current.Total, "PRACCT")
+            Sale.DiscountSaleByPercent(10)
+            current.AddTender(New Tender With {.PaymentType = "VISA", .Amount = 5D})
+            Dim charge As New OnAccount(current.Total - 5D, "PRACCT")
             Assert.True(PrinterFunctions.PrintSale(current))
-            ' The receipt, then the copy the customer signs.
-            Assert.Equal(2, JournalJobs().Count)
+            ' The receipt, the card copy, then the copy the customer signs.
+            Dim jobs As List(Of String) = JournalJobs()
+            Assert.Equal(3, jobs.Count)
+            Assert.Matches(" 10(\.0+)?% ", jobs(0))
         Finally
             setting.SetValue(store, shipped)
+            message.SetValue(printer, style)
         End Try
     End Sub
 

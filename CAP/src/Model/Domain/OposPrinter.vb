@@ -1005,15 +1005,15 @@ Public Class OposPrinter
                 Case "1"c
                     printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.YouSaved + " " + pSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
                 Case "2"c
-                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.YouSaved + " " + ((pSale.SubTotal + pSale.Discount) / pSale.Discount * 100).ToString() + "% " + vbCrLf
+                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.YouSaved + " " + Math.Round(pSale.Discount / (pSale.SubTotal + pSale.Discount) * 100, 2).ToString() + "% " + vbCrLf
                 Case "3"c
-                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.YouSaved + " " + ((pSale.SubTotal + pSale.Discount) / pSale.Discount * 100).ToString() + "% " + StyleSheet.getInstance().PrinterOutput.WhichIs + pSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
+                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.YouSaved + " " + Math.Round(pSale.Discount / (pSale.SubTotal + pSale.Discount) * 100, 2).ToString() + "% " + StyleSheet.getInstance().PrinterOutput.WhichIs + pSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
                 Case "4"c
                     printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.Discount + " " + pSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
                 Case "5"c
-                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.Discount + " " + ((pSale.SubTotal + pSale.Discount) / pSale.Discount * 100).ToString() + "% " + vbCrLf
+                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.Discount + " " + Math.Round(pSale.Discount / (pSale.SubTotal + pSale.Discount) * 100, 2).ToString() + "% " + vbCrLf
                 Case "6"c
-                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.Discount + " " + ((pSale.SubTotal + pSale.Discount) / pSale.Discount * 100).ToString() + "% " + StyleSheet.getInstance().PrinterOutput.WhichIs + pSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
+                    printLn = vbCrLf + Right + StyleSheet.getInstance().PrinterOutput.Discount + " " + Math.Round(pSale.Discount / (pSale.SubTotal + pSale.Discount) * 100, 2).ToString() + "% " + StyleSheet.getInstance().PrinterOutput.WhichIs + pSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)) + " " + vbCrLf
                 Case Else
                     good = False
             End Select

@@ -250,8 +250,8 @@ Namespace Model.Domain
             Dim printers As PrinterContainer = PrinterContainer.Instance()
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
-            ' If slot 0 is Nothing, the PrinterOn check is skipped and the gift receipt is still
-            ' sent to the CashSales printer.
+            ' If slot 0 is Nothing, no printer is set up: nothing prints and the function still
+            ' returns True, as in PrintSale.
             If printers.Printer(0) IsNot Nothing Then
                 'Check to see if the Sales printer is on
                 If Not printers.Printer(printerFunctions.CashSales).PrinterOn Then
@@ -259,7 +259,7 @@ Namespace Model.Domain
                 End If
             End If
 
-            printers.Printer(printerFunctions.CashSales).PrintGiftRec(pSale)
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.CashSales).PrintGiftRec(pSale)
 
             Return True
         End Function
@@ -335,12 +335,11 @@ Namespace Model.Domain
                 'Depending on config, print Return Recipt and/or On Account
                 'First, Figure out what reciepts we need to print.
                 For Each tender In pSale.lstTender
-                    ' The loop stops at the first card tender. An "ON ACCOUNT" tender listed after
-                    ' a card tender does not set boolHasOnAccount, but one listed before it does.
+                    ' Every tender is looked at, so an "ON ACCOUNT" tender sets boolHasOnAccount
+                    ' whether it comes before or after a card tender.
                     ' Both "MASTERCARD" and "MASTER CARD" count as card tenders.
                     If tender.PaymentType = "EDC" Or tender.PaymentType = "EBT" Or tender.PaymentType = "JCB" Or tender.PaymentType = "VISA" Or tender.PaymentType = "DISCOVER" Or tender.PaymentType = "MASTERCARD" Or tender.PaymentType = "MASTER CARD" Then
                         boolHASCHARGEBLICK = True
-                        Exit For
                     ElseIf tender.PaymentType = "ON ACCOUNT" Then
                         boolHasOnAccount = True
                     End If

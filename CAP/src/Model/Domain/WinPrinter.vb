@@ -1316,9 +1316,9 @@ Namespace Model.Domain
 
             PrintLayawayItems(y, e, oLayaway)
 
-            ' TempNum2 counts layaway items drawn so far. Totals print once it reaches Count - 1.
-            ' An empty layaway (Count 0) still gets totals, because 0 >= -1.
-            If TempNum2 >= (oLayaway.LineItems.Count - 1) Then
+            ' TempNum2 counts layaway items drawn so far. Totals print once all of them are drawn.
+            ' An empty layaway (Count 0) still gets totals, because 0 >= 0.
+            If TempNum2 >= oLayaway.LineItems.Count Then
                 TotalYLay(e, y, oLayaway)
             End If
 
@@ -1379,7 +1379,7 @@ Namespace Model.Domain
 
             PrintLayawayItems(y, e, oLayaway)
 
-            If TempNum2 >= (oLayaway.LineItems.Count - 1) Then
+            If TempNum2 >= oLayaway.LineItems.Count Then
                 TotalYLay(e, y, oLayaway)
             End If
 
@@ -2246,15 +2246,15 @@ Exit_If:
                                 Case "1"c
                                     e.Graphics.DrawString((StyleSheet.getInstance.PrinterOutput.YouSaved + " " + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode))), oFont, Brushes.Black, 5, yLine)
                                 Case "2"c
-                                    e.Graphics.DrawString((StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "%"), oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString((StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "%"), oFont, Brushes.Black, 5, yLine)
                                 Case "3"c
-                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 Case "4"c
                                     e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 Case "5"c
-                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "%", oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "%", oFont, Brushes.Black, 5, yLine)
                                 Case "6"c
-                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 Case Else
                                     iDisc = False
                             End Select
@@ -2958,15 +2958,15 @@ Exit_If:
                                 Case "1"c
                                     e.Graphics.DrawString((StyleSheet.getInstance.PrinterOutput.YouSaved + " " + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode))), oFont, Brushes.Black, 5, yLine)
                                 Case "2"c
-                                    e.Graphics.DrawString((StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "%"), oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString((StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "%"), oFont, Brushes.Black, 5, yLine)
                                 Case "3"c
-                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 Case "4"c
                                     e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 Case "5"c
-                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "%", oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "%", oFont, Brushes.Black, 5, yLine)
                                 Case "6"c
-                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(((oSale.SubTotal + oSale.Discount) / oSale.Discount) * 100) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
+                                    e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.Discount + " " + CStr(Math.Round(oSale.Discount / (oSale.SubTotal + oSale.Discount) * 100, 2)) + "% " + StyleSheet.getInstance.PrinterOutput.WhichIs + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 Case Else
                                     iDisc = False
                             End Select
