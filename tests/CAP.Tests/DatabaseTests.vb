@@ -11,6 +11,7 @@ Public Class DatabaseTests
     Public Sub CommonAndTendersLoadFromTheRowsWritten()
         Assert.Equal("1", Trim(Common.Instance.StoreNumber))
         Assert.Equal("CASH", TenderType.Instance(1))
+        Assert.Equal(0, TenderType.Instance("ZZ").ID)
         Assert.Equal(3, DBTenderTypes.LoadList(New List(Of DBCondition)).Count)
     End Sub
 

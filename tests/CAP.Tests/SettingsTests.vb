@@ -32,6 +32,10 @@ Public Class SettingsTests
         Assert.Equal(5D, layaway.StartupFee)
         Assert.Equal(25D, layaway.MinDollar)
         Assert.True(layaway.PullLayaway)
+
+        ' A city given twice keeps its first rate, and the cities after it still load.
+        TestEnvironment.Execute("INSERT INTO Notes (FILECODE, REFCODE, LINENUM, NoteWIDTH, NoteTEXT) VALUES ('a', '1', '0001', 80, 'Dayton 2 Dayton 3 Akron 1')")
+        Assert.Equal(New Dictionary(Of String, Decimal) From {{"Dayton", 2D}, {"Akron", 1D}}, CAP.Model.Domain.Notes.LoadCityTaxes())
     End Sub
 
     <Fact>
@@ -45,6 +49,8 @@ Public Class SettingsTests
         Assert.Equal("", settingsIni.getvalue("TESTS", "Color"))
         settingsIni.DeleteData("TESTS", "Colour", Nothing)
         Assert.Equal("gone", settingsIni.getvalue("TESTS", "Colour", "gone"))
+        Dim missing As New INI With {.File_Name = "no-such.ini"}
+        Assert.Equal("", CType(missing.FindValueInFile("Blue"), Object(,))(0, 0))
     End Sub
 
     <Fact>

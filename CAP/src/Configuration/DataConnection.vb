@@ -278,8 +278,9 @@ ExitFunction:
             Dim keyList As Object
             Dim keyAndValueList As Object
 
-            ' If the file was missing when File_Name was set, the function returns Nothing instead
-            ' of an array.
+            ' If the file was missing when File_Name was set, the result is the single row ("", "")
+            ' of an empty section.
+            GetAllKeysValuesInSection = New Object(0, 1) {{"", ""}}
             If Not fileExist Then GoTo ExitFunction
 
             'Create a string with which to fill the buffer 

@@ -136,7 +136,7 @@ Public Class TenderType
                         End If
                     End If
 
-                    If (Key.Key.StartsWith(psDescription.Substring(0, 3).ToUpper())) Then
+                    If (Key.Key.StartsWith(Left(psDescription, 3).ToUpper())) Then
                         psDescription = (Key.Key)
                         Return mTenderList(psDescription)
                     End If

@@ -73,14 +73,14 @@ Public Class Notes
                     Next
                     rows = lst
                     ' The rows.Count bound is read once when the loop starts. Adding 1 to i inside
-                    ' the loop skips the rate token that was just used.
+                    ' the loop skips each name's rate token, also when the name was already added.
                     For i As Integer = 0 To rows.Count - 1
                         If Not cityTaxes.ContainsKey(rows(i)) Then
                             ' With an odd token count the last name has no rate, so rows(i + 1)
                             ' throws and the catch below ends parsing.
                             cityTaxes.Add(rows(i), CDec(rows(i + 1)))
-                            i = i + 1
                         End If
+                        i = i + 1
                     Next
                 End If
             Next
