@@ -119,6 +119,29 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub AWindowsLayawayReceiptPrintsItsTotalsOnceAfterTheLastItem()
+        UsePrinter("PDF", "Win")
+        Park.Start()
+        Sale.ResetSale()
+        ' Eleven laid-away items fill the first page and the twelfth goes on the second.
+        For i = 1 To 12
+            Dim row As New LineItem("PRK.000.001", 1D, 0D, "Row " & i, "A"c)
+        Next
+        Sale.CurrentSale.Customer = Customer.Load("PK1")
+        Dim lay As New Layaway(New LayawayLoad().Reference, 10D)
+        ' The receipt reads its unit prices back from text in the style sheet's currency, as a US till does.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            Dim receipt As String = PrintedPdf(Sub() PrinterContainer.Instance().Printer(0).PrintSaleLayaway(Sale.CurrentSale))
+            Assert.Contains("Row 12", receipt.Split(ControlChars.FormFeed)(1))
+            Assert.Single(Text.RegularExpressions.Regex.Matches(receipt, "Layaway balance"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WindowsPrinterPrintsListsAndTheCashDrawerReport()
         UsePrinter("PDF", "Win")
         PrintedPdf(AddressOf SaveTwoItemSale)
