@@ -195,6 +195,11 @@ Public Class PrintTests
         ' With no printer set up nothing prints.
         UsePrinter("", "")
         Assert.True(PrinterFunctions.PrintGiftRec(saved))
+        PrinterFunctions.PrintQuote("PRQ1")
+        PrinterFunctions.SaveWorkOrder()
+        PrinterFunctions.PrintCashDrawerReportSummary(New DrawerView)
+        PrinterFunctions.printCashDrawerReport(New DrawerView)
+        PrinterFunctions.printGrid(Nothing)
     End Sub
 
     <Fact>

@@ -414,8 +414,8 @@ Namespace Model.Domain
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
             ' Cash drawer reports, both summary and full, use the Lists printer slot rather than
-            ' Reports.
-            printers.Printer(printerFunctions.Lists).printCashDrawerReportSummary(IDrawer)
+            ' Reports. Here and below, with no printer set up (slot 0 empty) nothing prints.
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.Lists).printCashDrawerReportSummary(IDrawer)
         End Sub
 
         Public Shared Sub PrintQuote(ByVal referance As String)
@@ -423,21 +423,21 @@ Namespace Model.Domain
             Dim printers As PrinterContainer = PrinterContainer.Instance()
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
-            printers.Printer(printerFunctions.Quote).PrintQuote(referance)
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.Quote).PrintQuote(referance)
         End Sub
 
         Public Shared Sub SaveWorkOrder()
             Dim printers As PrinterContainer = PrinterContainer.Instance()
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
-            printers.Printer(printerFunctions.WorkOrder).SaveWorkOrder()
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.WorkOrder).SaveWorkOrder()
         End Sub
 
         Public Shared Sub printCashDrawerReport(ByRef IDrawer As ICashDrawerReport)
             Dim printers As PrinterContainer = PrinterContainer.Instance()
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
-            printers.Printer(printerFunctions.Lists).printCashDrawerReport(IDrawer)
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.Lists).printCashDrawerReport(IDrawer)
         End Sub
 
         Public Shared Sub printGrid(ByRef pICustomerSalesHistory As CAP.PresentationModel.Interfaces.ICustomerSalesHistory)
@@ -445,7 +445,7 @@ Namespace Model.Domain
             Dim printerFunctions As PrinterFunctions = PrinterFunctions.getInstance()
 
             ' The customer sales history grid uses the Reports printer slot.
-            printers.Printer(printerFunctions.Reports).PrintGrid(pICustomerSalesHistory)
+            If printers.Printer(0) IsNot Nothing Then printers.Printer(printerFunctions.Reports).PrintGrid(pICustomerSalesHistory)
         End Sub
 
     End Class
