@@ -83,16 +83,20 @@ Public Class DBShipping
 			bQuery = DBShipping.bGetQuery(DBName, lstDBCondition, sQuery, "Update")
 		End If
 		If (bQuery = True) Then
-			sQuery = ReplaceLine(sQuery, "@UID", ID)
-			sQuery = ReplaceLine(sQuery, "@ARCode", ARCode)
-			sQuery = ReplaceLine(sQuery, "@NameShipTo", NameShipTo)
-			sQuery = ReplaceLine(sQuery, "@line1", line1)
-			sQuery = ReplaceLine(sQuery, "@line2", line2)
-			sQuery = ReplaceLine(sQuery, "@Line3", Line3)
-			sQuery = ReplaceLine(sQuery, "@line4", line4)
-			sQuery = ReplaceLine(sQuery, "@Flag", Flag, True)
+			Dim sValues As New List(Of Object)
+			sQuery = ReplaceParameter(sQuery, "@UID", ID, sValues)
+			sQuery = ReplaceParameter(sQuery, "@ARCode", ARCode, sValues)
+			sQuery = ReplaceParameter(sQuery, "@NameShipTo", NameShipTo, sValues)
+			sQuery = ReplaceParameter(sQuery, "@line1", line1, sValues)
+			sQuery = ReplaceParameter(sQuery, "@line2", line2, sValues)
+			sQuery = ReplaceParameter(sQuery, "@Line3", Line3, sValues)
+			sQuery = ReplaceParameter(sQuery, "@line4", line4, sValues)
+			sQuery = ReplaceParameter(sQuery, "@Flag", Flag, sValues, True)
 			dbComm = New OleDb.OleDbCommand(sQuery, dbConnection)
 			dbComm.CommandType = CommandType.Text
+			For Each sValue In sValues
+				dbComm.Parameters.AddWithValue("?", sValue)
+			Next
 			dbComm.ExecuteNonQuery()
 		End If
 	End Sub
