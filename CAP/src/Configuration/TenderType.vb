@@ -120,7 +120,8 @@ Public Class TenderType
             If Trim(psDescription) <> "" Then
                 ' Goes in dictionary order. FOO and EBT map to each other; the checks see the
                 ' argument as given, so only upper-case input hits them. Otherwise the first key
-                ' sharing three leading characters wins, e.g. "visa card" finds "VISA".
+                ' sharing three leading characters (all of a shorter argument) wins, e.g. "visa
+                ' card" finds "VISA".
                 For Each Key As System.Collections.Generic.KeyValuePair(Of String, TenderType) In mTenderList
                     If psDescription.StartsWith("FOO".ToUpper()) Then
                         If Key.Key.Contains("EBT") Then
