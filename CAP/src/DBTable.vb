@@ -303,8 +303,9 @@ Public MustInherit Class DBTable
     ''' ReplaceLine, Nothing goes as "" and a control character as a space.
     ''' </summary>
     Shared Function ReplaceParameter(ByVal query As String, ByVal atLine As String, ByVal value As Object, ByVal values As List(Of Object), Optional ByVal last As Boolean = False) As String
-        If value Is Nothing OrElse (TypeOf value Is Char AndAlso Char.IsControl(CChar(value))) Then value = If(value Is Nothing, "", " ")
-        values.Add(If(TypeOf value Is Char, value.ToString, value))
+        If value Is Nothing Then value = ""
+        If TypeOf value Is Char Then value = If(Char.IsControl(CChar(value)), " ", value.ToString)
+        values.Add(value)
         Return Replace(query, atLine + If(last, "", ","), "?" + If(last, "", ","), 1, 1)
     End Function
 
