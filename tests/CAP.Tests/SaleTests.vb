@@ -92,13 +92,24 @@ Public Class SaleTests
     Public Sub ASaveLeftHalfDoneIsMarkedAbandonedWithItsLines()
         Dim s = RingUpAndSave()
         Dim heads = DBSale.LoadList(New List(Of DBCondition)).Count
-        ' The progress log a Save stopped among its lines leaves behind.
-        IO.File.WriteAllLines(TestEnvironment.DataPath & "\0191895649", {"Sale at: " & Now, "SimpleSave Start", CStr(s.SalesID - 1), CStr(s.SalesID), "LineItem Start"})
+        TestEnvironment.Execute("INSERT INTO Names (NameID, arcode, LASTNAME, TOTALSALES) VALUES (8103, 'SELLUN', 'Undo', 50)")
+        ' The progress log a Save stopped after its customer's total leaves behind.
+        IO.File.WriteAllLines(TestEnvironment.DataPath & "\0191895649", {"Sale at: " & Now, "FrequentBuyerO Start", "SELLUN", "21.60", "SimpleSave Start", CStr(s.SalesID - 1), CStr(s.SalesID), "LineItem Start", "Customer Start"})
         Assert.False(Sale.UndoFailedSave())
         Assert.Equal(heads, DBSale.LoadList(New List(Of DBCondition)).Count)
         Assert.Equal("L"c, DBSale.LoadList(New List(Of DBCondition) From {New DBCondition("Invoice", "=", s.Invoice, "Where")}).Single().Status)
         Assert.All(DBSaleLine.LoadByID(s.SalesID), Sub(l) Assert.Equal("L", Trim(l.Status)))
+        Assert.Equal(28.4D, Customer.Load("SELLUN").TotalSales)
         Assert.True(Sale.UndoFailedSave())
+
+        ' A sale kept with status "P" has finished its save, so it leaves no log to undo.
+        Sale.ResetSale()
+        Dim kept As Sale = Sale.AddItem("SELL-B")
+        kept.Status = "P"c
+        kept.Save(False)
+        Assert.True(Sale.UndoFailedSave())
+        Assert.Equal("P"c, DBSale.LoadList(New List(Of DBCondition) From {New DBCondition("Invoice", "=", kept.Invoice, "Where")}).Single().Status)
+        Sale.ResetSale()
     End Sub
 
     <Fact>

@@ -1035,7 +1035,7 @@ printSale:
         Dim roundedTo As Integer
         Dim dataPath As String = DatabaseSettings.GetDatabaseSetting().DataPath
         ' This file is a progress log for the save. Each step writes a marker line before it runs,
-        ' and the file is deleted only after "Sale Complete". UndoFailedSave reads it at this
+        ' and the file is deleted once the save has finished. UndoFailedSave reads it at this
         ' first path.
         Dim filePath As String = dataPath & "\" & FILE_NAME
 
@@ -1046,163 +1046,170 @@ printSale:
         End If
 
         filex = My.Computer.FileSystem.OpenTextFileWriter(filePath, True)
+        Try
 
 
-        ' Cash rounding works on the cents of Total only. Example: Total 12.37 with RoundTo 5
-        ' gives cents 37 and remainder 2; 2 is below 2.5, so the first branch runs with argument
-        ' 2 * -1 = -2, giving 12.35. A remainder of 0 adds no line. UpdatePrices then runs so the logged
-        ' and saved totals include the added line.
-        If (StoreSettings.getInstance().Country.Round) Then
-            roundedAmount = Total
-            roundedInt = Math.Truncate(Total)
-            roundedTo = StoreSettings.getInstance().Country.RoundTo
-            roundedAmount = roundedAmount - roundedInt
-            ' roundedAmount holds only the fraction of a value already rounded to 2 places, so
-            ' this Integer conversion yields whole cents from 0 to 99.
-            roundedInt = roundedAmount * 100
-            roundedInt = roundedInt Mod roundedTo
-            If roundedInt = 0 Then
-            ElseIf roundedInt < roundedTo / 2 Then
-                lstLineItems.Add(New LineItem(roundedInt * -1))
+            ' Cash rounding works on the cents of Total only. Example: Total 12.37 with RoundTo 5
+            ' gives cents 37 and remainder 2; 2 is below 2.5, so the first branch runs with argument
+            ' 2 * -1 = -2, giving 12.35. A remainder of 0 adds no line. UpdatePrices then runs so the logged
+            ' and saved totals include the added line.
+            If (StoreSettings.getInstance().Country.Round) Then
+                roundedAmount = Total
+                roundedInt = Math.Truncate(Total)
+                roundedTo = StoreSettings.getInstance().Country.RoundTo
+                roundedAmount = roundedAmount - roundedInt
+                ' roundedAmount holds only the fraction of a value already rounded to 2 places, so
+                ' this Integer conversion yields whole cents from 0 to 99.
+                roundedInt = roundedAmount * 100
+                roundedInt = roundedInt Mod roundedTo
+                If roundedInt = 0 Then
+                ElseIf roundedInt < roundedTo / 2 Then
+                    lstLineItems.Add(New LineItem(roundedInt * -1))
 
-            Else
-                lstLineItems.Add(New LineItem(roundedTo - roundedInt))
+                Else
+                    lstLineItems.Add(New LineItem(roundedTo - roundedInt))
+                End If
+
+                Me.UpdatePrices()
             End If
 
-            Me.UpdatePrices()
-        End If
+            filex.WriteLine("Sale at: " & Now)
 
-        filex.WriteLine("Sale at: " & Now)
-
-        If Customer IsNot Nothing Then
-
-
-            ' UndoFailedSave reads the marker, then the ARCode, then the total, in this order.
-            ' Keep the three lines together.
-            filex.WriteLine("FrequentBuyerO Start")
-            filex.WriteLine(Customer.ARCode)
-            filex.WriteLine(Me.Total)
-
-            If Customer.FrequentBuyerO IsNot Nothing Then
-                Customer.FrequentBuyerO.Save()
-            End If
-        End If
-
-        filex.WriteLine("SimpleSave Start")
-        ' The last sale ID before saving and the ID returned by SimpleSave are written as a pair.
-        ' Recovery reads both to find the row that was written.
-        filex.WriteLine(DBSale.LastSaleID)
-        oDBSale = SimpleSave()
-        filex.WriteLine(oDBSale.SalesID)
-        If oDBSale.InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordInDatabase Then
-            newSale = False
-        Else
-            newSale = True
-        End If
-        filex.WriteLine("LineItem Start")
-
-        ' Line positions passed to Save are 1-based in list order.
-        For Each Line In lstLineItems
-            Line.Shipped = Line.Order
-            Line.Save(SalesID, Invoice, lstLineItems.IndexOf(Line) + 1, newSale)
-        Next
-
-
-        Exceptions.FinalizeExceptions()
-
-        ' With status "P", everything below is skipped. That includes closing and deleting the log
-        ' and replacing the current sale.
-        If oDBSale.Status <> "P" Then
             If Customer IsNot Nothing Then
-                If Trim(Customer.ARCode).Length > 0 And Customer.ARCode <> "Empty" Then
-                    For Each LI In lstLineItems
-                        Dim lastSale As Date = Now
-                        ' ROA lines are left out of the customer's sales total and last sale date.
-                        If Trim(LI.SL) <> "~ROA" Then
-                            Customer.LastSaleDate = lastSale
-                            Customer.TotalSales += LI.LineTotal
-                        End If
-                    Next
-                    filex.WriteLine("Customer Start")
-                    Customer.Save()
+
+
+                ' UndoFailedSave reads the marker, then the ARCode, then the total, in this order.
+                ' Keep the three lines together.
+                filex.WriteLine("FrequentBuyerO Start")
+                filex.WriteLine(Customer.ARCode)
+                filex.WriteLine(Me.Total)
+
+                If Customer.FrequentBuyerO IsNot Nothing Then
+                    Customer.FrequentBuyerO.Save()
                 End If
             End If
 
-            If (CAP.Configuration.StoreSettings.getInstance.TrackReturns) Then
-                If (CurrentSale.InternalUseSale IsNot Nothing) Then
-                    filex.WriteLine("InternalUse Start")
-
-                    For Each LN In InternalUseSale.lstLineItems
-                        filex.WriteLine(LN.SL)
-                    Next
-                    InternalUse.Save()
-                End If
+            filex.WriteLine("SimpleSave Start")
+            ' The last sale ID before saving and the ID returned by SimpleSave are written as a pair.
+            ' Recovery reads both to find the row that was written.
+            filex.WriteLine(DBSale.LastSaleID)
+            oDBSale = SimpleSave()
+            filex.WriteLine(oDBSale.SalesID)
+            If oDBSale.InDatabaseStatus = DBTable.RecordInDatabaseStatus.RecordInDatabase Then
+                newSale = False
+            Else
+                newSale = True
             End If
+            filex.WriteLine("LineItem Start")
 
-            If printOption Then
-                PrinterFunctions.PrintSale(Me)
-            End If
-
-            If Trim(HoldReference) <> "" Then
-                'Don't matter if it is an ROA or a layaway also On a layaway we do not want to flag the hold otherwise we lose track of it so don't flag it.
-                If HoldUID <> -1 Then
-                    Dim HoldTrans As New Hold(HoldUID)
+            ' Line positions passed to Save are 1-based in list order.
+            For Each Line In lstLineItems
+                Line.Shipped = Line.Order
+                Line.Save(SalesID, Invoice, lstLineItems.IndexOf(Line) + 1, newSale)
+            Next
 
 
+            Exceptions.FinalizeExceptions()
 
-                    If HoldTrans.TransType = "Work Order" Then
-                        Dim pWOrder As DBWorkOrder = DBWorkOrder.Load(HoldUID)
-                        pWOrder.Status = "F"c
-                        pWOrder.Save()
-                    ElseIf HoldTrans.TransType = "Layaway" Then
-                        Dim pLayaway As New Layaway(HoldReference)
-                        pLayaway.LayawayFinalize()
+            ' With status "P", everything below is skipped and the sale stays current. Its log is
+            ' still closed and deleted, as that save is finished.
+            If oDBSale.Status <> "P" Then
+                If Customer IsNot Nothing Then
+                    If Trim(Customer.ARCode).Length > 0 And Customer.ARCode <> "Empty" Then
+                        For Each LI In lstLineItems
+                            Dim lastSale As Date = Now
+                            ' ROA lines are left out of the customer's sales total and last sale date.
+                            If Trim(LI.SL) <> "~ROA" Then
+                                Customer.LastSaleDate = lastSale
+                                Customer.TotalSales += LI.LineTotal
+                            End If
+                        Next
+                        filex.WriteLine("Customer Start")
+                        Customer.Save()
                     End If
                 End If
-            End If
-            ' When this sale returns another one, every line of the original is flagged "SP". A
-            ' note keyed by the original invoice plus this sale's date records it.
-            If (IDReturnedSale <> -1) Then
-                filex.WriteLine("Set Exception of returned Lines Start")
-                Dim lLines As List(Of DBSaleLine)
-                lLines = DBSaleLine.LoadByID(IDReturnedSale)
 
-                For Each line In lLines
-                    line.Exception = "SP"
-                    line.Save(DBTable.RecordInDatabaseStatus.RecordInDatabase)
-                Next
-                If lLines.Count > 0 Then
-                    Dim notes As New Notes(lLines(0).Invoice + SaleDate.ToString("yyyyMMdd"), "Transaction Returned " + Invoice, "i"c)
-                    notes.Save()
+                If (CAP.Configuration.StoreSettings.getInstance.TrackReturns) Then
+                    If (CurrentSale.InternalUseSale IsNot Nothing) Then
+                        filex.WriteLine("InternalUse Start")
+
+                        For Each LN In InternalUseSale.lstLineItems
+                            filex.WriteLine(LN.SL)
+                        Next
+                        InternalUse.Save()
+                    End If
                 End If
-            End If
-            If ShipToAddress IsNot Nothing Then
-                filex.WriteLine("ShipTo Start")
-                filex.WriteLine(Invoice + SaleDate.ToString("yyyyMMdd"))
-                ShipTo()
-            End If
-            If sROAInvoice IsNot Nothing Then
-                filex.WriteLine("ProcessROAInvoice Start")
-                ProcessROAInvoice()
-            End If
-            If SaleSerialCodes IsNot Nothing Then
-                filex.WriteLine("SaveSerial Start")
-                SaveSerial()
 
-            End If
-            If ReturnSerialCodes IsNot Nothing Then
-                filex.WriteLine("ReturnSerial Start")
-                ReturnSerial()
-            End If
+                If printOption Then
+                    PrinterFunctions.PrintSale(Me)
+                End If
 
-            filex.WriteLine("Sale Complete")
+                If Trim(HoldReference) <> "" Then
+                    'Don't matter if it is an ROA or a layaway also On a layaway we do not want to flag the hold otherwise we lose track of it so don't flag it.
+                    If HoldUID <> -1 Then
+                        Dim HoldTrans As New Hold(HoldUID)
+
+
+
+                        If HoldTrans.TransType = "Work Order" Then
+                            Dim pWOrder As DBWorkOrder = DBWorkOrder.Load(HoldUID)
+                            pWOrder.Status = "F"c
+                            pWOrder.Save()
+                        ElseIf HoldTrans.TransType = "Layaway" Then
+                            Dim pLayaway As New Layaway(HoldReference)
+                            pLayaway.LayawayFinalize()
+                        End If
+                    End If
+                End If
+                ' When this sale returns another one, every line of the original is flagged "SP". A
+                ' note keyed by the original invoice plus this sale's date records it.
+                If (IDReturnedSale <> -1) Then
+                    filex.WriteLine("Set Exception of returned Lines Start")
+                    Dim lLines As List(Of DBSaleLine)
+                    lLines = DBSaleLine.LoadByID(IDReturnedSale)
+
+                    For Each line In lLines
+                        line.Exception = "SP"
+                        line.Save(DBTable.RecordInDatabaseStatus.RecordInDatabase)
+                    Next
+                    If lLines.Count > 0 Then
+                        Dim notes As New Notes(lLines(0).Invoice + SaleDate.ToString("yyyyMMdd"), "Transaction Returned " + Invoice, "i"c)
+                        notes.Save()
+                    End If
+                End If
+                If ShipToAddress IsNot Nothing Then
+                    filex.WriteLine("ShipTo Start")
+                    filex.WriteLine(Invoice + SaleDate.ToString("yyyyMMdd"))
+                    ShipTo()
+                End If
+                If sROAInvoice IsNot Nothing Then
+                    filex.WriteLine("ProcessROAInvoice Start")
+                    ProcessROAInvoice()
+                End If
+                If SaleSerialCodes IsNot Nothing Then
+                    filex.WriteLine("SaveSerial Start")
+                    SaveSerial()
+
+                End If
+                If ReturnSerialCodes IsNot Nothing Then
+                    filex.WriteLine("ReturnSerial Start")
+                    ReturnSerial()
+                End If
+
+                filex.WriteLine("Sale Complete")
+                filex.Close()
+                ' Deleting the log marks the save as finished for UndoFailedSave. The saved sale
+                ' becomes PreviousSale, and a fresh sale becomes current.
+                If File.Exists(filePath) Then File.Delete(filePath)
+                mPreviousSale = Me
+                mSale = New Sale
+            Else
+                filex.Close()
+                File.Delete(filePath)
+            End If
+        Finally
             filex.Close()
-            ' Deleting the log marks the save as finished for UndoFailedSave. The saved sale
-            ' becomes PreviousSale, and a fresh sale becomes current.
-            If File.Exists(filePath) Then File.Delete(filePath)
-            mPreviousSale = Me
-            mSale = New Sale
-        End If
+        End Try
 
     End Sub
     ''' <summary>
@@ -1310,6 +1317,7 @@ printSale:
                     If dCustomer.FrequentBuyerO IsNot Nothing Then
                         dCustomer.FrequentBuyerO = New FrequentBuyer(sARCode)
                         dCustomer.FrequentBuyerO.CurBalance = dCustomer.FrequentBuyerO.CurBalance - dAmount
+                        dCustomer.FrequentBuyerO.Save()
                     End If
 
                 ElseIf oId = "SimpleSave Start" Then
@@ -1328,7 +1336,6 @@ printSale:
                     oDBSale.Status = "L"c ' The general status for an abandoned sale
                     oDBSale.Save(False)
                 ElseIf oId = "LineItem Start" Then
-                    oId = reader.ReadLine()
                     oDBSaleLine = DBSaleLine.LoadByID(oDBSale.SalesID)
                     For Each oneLI In oDBSaleLine
                         oneLI.Status = "L"
@@ -1338,6 +1345,7 @@ printSale:
                     ' This relies on the "FrequentBuyerO Start" block appearing earlier in the
                     ' log, which Save's step order guarantees.
                     dCustomer.TotalSales -= dAmount
+                    dCustomer.Save()
                 ElseIf oId = "ProcessROAInvoice Start" Then
                 End If
             End While
