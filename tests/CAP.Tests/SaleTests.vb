@@ -162,6 +162,48 @@ Public Class SaleTests
     End Sub
 
     <Fact>
+    Public Sub ReturnsKeepTheSignOfTheirTaxAndALineTaxIsCountedOnce()
+        Dim common = CAP.Configuration.Common.Instance
+        Dim store = CAP.Configuration.StoreSettings.getInstance()
+        Dim ohio As Reflection.PropertyInfo = store.GetType().GetProperty("pOhioTaxTables", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim round = common.TaxRound, lineTotal = common.TaxLineTot, breakPoint = common.BreakPoint, rateAbove = common.TaxRateAbove
+        Try
+            ' Rounding up a refund's tax keeps it a refund: -15.00 at 8% is -1.20.
+            common.TaxRound = "Y"c
+            Sale.ResetSale()
+            Sale.AddItem("SELL-A", -1)
+            Assert.Equal(-1.2D, Sale.AddItem("SELL-B", -1).sTax)
+            common.TaxRound = round
+            ' Ohio tables round a refund's part cent away from zero, as they do a sale's: -1.604 is -1.61.
+            ohio.SetValue(store, True)
+            Sale.ResetSale()
+            Dim dept As New LineItem("SEL.000.001", 10.05D, 4D, "Hardware", "A"c)
+            Sale.ChangeLineItemQuantity(0, -1)
+            Assert.Equal(-1.61D, Sale.AddItem("SELL-A", -1).sTax)
+            ohio.SetValue(store, False)
+            ' Taxed by line, each line's tax is added once, however often the totals are worked out.
+            common.TaxLineTot = "L"c
+            Sale.ResetSale()
+            Sale.AddItem("SELL-A")
+            Assert.Equal(1.2D, Sale.AddItem("SELL-B").sTax)
+            ' Two units over a breakpoint of 7: 14.00 at 8% and the 6.00 above it at 5%.
+            common.BreakPoint = 7D
+            common.TaxRateAbove = 5
+            Sale.ResetSale()
+            Dim s As Sale = Sale.AddItem("SELL-A", 2)
+            Assert.Equal(1.42D, s.sTax)
+            Assert.Equal(0.3D, s.getModelLineItems(0).LineTax)
+        Finally
+            common.TaxRound = round
+            common.TaxLineTot = lineTotal
+            common.BreakPoint = breakPoint
+            common.TaxRateAbove = rateAbove
+            ohio.SetValue(store, False)
+            Sale.ResetSale()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AReturnedUntaxedLineIsNotTaxed()
         Sale.ResetSale()
         Sale.AddItem("SELL-A")

@@ -190,6 +190,8 @@ Public Class Tax
                     lBreakPointCt = 1
                 End If
                 For y As Integer = 1 To lBreakPointCt
+                    ' Each part adds only its own tax to the totals; the line's tax is set after the loop.
+                    oItem.LineTax = 0
                     If y = 2 Then
                         dBasis = oItem.SalePrice * oItem.Qty - dBreakpointAmt
                         nTaxRate = oCommon.TaxRateAbove
@@ -214,7 +216,7 @@ Public Class Tax
                             Else
                                 If oCommon.TaxRound = "Y" Then
                                     If oTax.Taxs < 0 Then
-                                        oTax.Taxs = CDec(-1 * Math.Round(CType(oTax.Taxs + 0.004, Double), 2, MidpointRounding.AwayFromZero))
+                                        oTax.Taxs = CDec(Math.Round(CType(oTax.Taxs - 0.004, Double), 2, MidpointRounding.AwayFromZero))
                                     Else
                                         oTax.Taxs = CDec(Math.Round(CType(oTax.Taxs + 0.004, Double), 2, MidpointRounding.AwayFromZero))
                                     End If
@@ -261,7 +263,7 @@ Public Class Tax
                 If Not (oCommon.TaxLineTot = "L" And oCommon.BreakPoint > 0 And Math.Abs(oItem.SalePrice) > oCommon.BreakPoint) Then
                     oItem.LineTax = CDec(Math.Round(CType(oItem.SalePrice * oItem.Qty * nTaxRate / 100, Single), 4, MidpointRounding.AwayFromZero))
                 ElseIf oCommon.BreakPoint > 0 And Math.Abs(oItem.SalePrice) > oCommon.BreakPoint Then
-                    oItem.LineTax = CDec(Math.Round(CType((oItem.SalePrice - (oCommon.BreakPoint * oItem.Qty)) * nTaxRate / 100, Single), 4, MidpointRounding.AwayFromZero))
+                    oItem.LineTax = CDec(Math.Round(CType((oItem.SalePrice * oItem.Qty - (oCommon.BreakPoint * oItem.Qty)) * nTaxRate / 100, Single), 4, MidpointRounding.AwayFromZero))
                 End If
 
                 'Calculate Second Tax on basis of item price
@@ -335,7 +337,7 @@ Public Class Tax
         lNumber = CInt(lNumber2)
 
         If ((Math.Abs(lNumber2) - Math.Abs(lNumber)) > 0.00001) Then
-            Return CDec((lNumber + 1) / 100)
+            Return CDec((lNumber + Math.Sign(lNumber2)) / 100)
         Else
             Return CDec(lNumber / 100)
         End If
