@@ -68,6 +68,12 @@ Public Class ItemTests
         Assert.Equal(3D, Sale.CurrentSale.getModelLineItems.Single().Qty)
         Assert.Equal(4D, rags.Qty)
         Sale.ResetSale()
+
+        ' Two for 8.00 as a bundle: a line already at 3.00 is left out, and the other four units make two bundles.
+        TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, TaxCode, DeptCode, RecordNum) VALUES ('91000110', 'SELL-U', 'Sponge', 5, 'A', 'SEL.000.001', 81011);" &
+            "INSERT INTO QPrice (SL, Qty, Price, QPType, InvUID) VALUES ('91000110', 2, 8, 'A', 81011)")
+        Dim sponges As New List(Of LineItem) From {New LineItem("SELL-U") With {.SalePrice = 3D}, New LineItem("SELL-U") With {.Qty = 3}, New LineItem("SELL-U")}
+        Assert.Equal({1D, 4D}, New QtyPrice(sponges).BestPrice("81011").Select(Function(l) l.Qty))
     End Sub
 
     <Fact>

@@ -122,8 +122,6 @@ Public Class QtyPrice
                                         If Litem.Qty = 0 Then
                                             RemoveLineItem.Add(Litem)
                                         End If
-                                    Else
-                                        ItemsNeeded = System.Convert.ToInt32(ItemsNeeded - Litem.Qty)
                                     End If
                                 End If
                             Next
