@@ -14,6 +14,15 @@ Public Class SettingsTests
         Assert.Equal(New Date(2026, 11, 30), store.MonthlyInv)
         Assert.Equal(0, store.Country.ID)
         Assert.False(store.Country.TaxInPrice)
+        Assert.False(store.AllowChangeDiscount)
+        Dim commonRow = Common.Instance()
+        Dim allowed = commonRow.AllowChangeDiscount
+        commonRow.AllowChangeDiscount = "Y"c
+        Try
+            Assert.True(New StoreSettings().AllowChangeDiscount)
+        Finally
+            commonRow.AllowChangeDiscount = allowed
+        End Try
 
         Dim station = StationSettings.getInstance()
         Assert.Equal("No", station.Printer.Ping)

@@ -391,10 +391,9 @@ Namespace Configuration
                 Else
                     pCreditLimit = False
                 End If
-                ' Set before the next comparison, which reads this value.
                 pSellByOrder = Common.Instance().OrderOfLookup
-
-                If pSellByOrder = Common.Instance().AllowChangeDiscount Then
+                ' Only an exact "Y" allows a line's discount to be changed.
+                If Common.Instance().AllowChangeDiscount = "Y" Then
                     pAllowChangeDiscount = True
                 Else
                     pAllowChangeDiscount = False
