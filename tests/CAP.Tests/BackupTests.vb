@@ -65,10 +65,13 @@ Public Class BackupTests
     <Fact>
     Public Sub ALocalOnlyBackupIsUnzippedOnsite()
         Dim local = Path.Combine(TestEnvironment.Root, "bk-onsite")
-        Call New Backup(True, local, Folders, "").ah(False)
+        Call New Backup(True, local, Folders, "s3cret").ah(False, "s3cret")
+        Using zip = ZipFile.Read(Path.Combine(local, "Backup" & Stamp & ".zip"))
+            Assert.All(zip.Entries, Sub(e) Assert.True(e.UsesEncryption))
+        End Using
 
         Dim target = Path.Combine(TestEnvironment.Root, "bk-unzipped")
-        Call New Restore(New RestoreScreen With {.RestorePath = target}).RestoreOnsite(New List(Of String) From {Path.Combine(local, "Backup" & Stamp & ".zip")})
+        Call New Restore(New RestoreScreen With {.RestorePath = target, .Password = "s3cret"}).RestoreOnsite(New List(Of String) From {Path.Combine(local, "Backup" & Stamp & ".zip")})
         Dim restored = Directory.GetFiles(target, "*", SearchOption.AllDirectories)
         Assert.Equal("file of bk-a", File.ReadAllText(restored.Single(Function(f) f.EndsWith("/bk-a/bk-a.txt"))))
         Assert.Single(restored, Function(f) f.EndsWith("/sqlbackup/CAPDATA8" & Stamp & ".bak"))
@@ -87,6 +90,11 @@ Public Class BackupTests
         Assert.Equal({"cap/restore/Backup" & Stamp & ".zip"}, remote)
         restore.DownLoadFiles(remote)
         restore.SQLRestore()
+        ' A file the server does not give fails the download instead of being left out.
+        For Each missing In {"cap/restore/Missing.zip", "cap/restore/Missing.txt"}
+            Dim failing As New Restore(ftp, New RestoreScreen With {.RestorePath = Path.Combine(TestEnvironment.Root, "bk-restore")})
+            Assert.Throws(Of WebException)(Sub() failing.DownLoadFiles(New List(Of String) From {missing}))
+        Next
         Try
             Assert.Equal("Kept in the backup", Trim(DBShipping.Load("BKUP1").NameShipTo))
         Finally

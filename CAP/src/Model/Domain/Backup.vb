@@ -198,6 +198,8 @@ Public Class Backup
     Public Sub zip(ByVal ZipName As String, Optional ByVal Password As String = "")
         Using deviceZip As New Ionic.Zip.ZipFile(ZipName)
             deviceZip.UseZip64WhenSaving = CType(-1, Zip64Option)
+            ' An empty password would still encrypt, so only a given one is set.
+            If Password <> "" Then deviceZip.Password = Password
 
             For Each s In mBackupList
                 ' Contains matches anywhere in the full path. The .bak is not excluded, so the

@@ -21,6 +21,8 @@ Namespace Model.Domain
         Public Property ZipPassword As String
         Public Property RestorePath As String
         Private Property zipList As List(Of String)
+        ' A download that failed, for DownLoadFiles to throw once its downloads are done.
+        Private mDownloadError As WebException
 
         Sub New(pFTPSettings As FTPSettings, piRestore As PresentationModel.Interfaces.Backup.IRestore)
             mFTPSettings = pFTPSettings
@@ -48,6 +50,7 @@ Namespace Model.Domain
                 ' Zip files download on this thread because Unzip needs the complete file.
                 If sFileName.Contains(".zip") Then
                     RestoreFile(sFileName)
+                    If mDownloadError IsNot Nothing Then Throw mDownloadError
                     Unzip(RestorePath & "\" & sFileName)
                 Else
                     If sFileName.Contains(".") Then
@@ -74,6 +77,7 @@ Namespace Model.Domain
             For Each thrd In lstThreads
                 thrd.Join()
             Next
+            If mDownloadError IsNot Nothing Then Throw mDownloadError
         End Sub
 
         Private Function IsInsideRestorePath(ByVal psPath As String) As Boolean
@@ -89,7 +93,7 @@ Namespace Model.Domain
                 mFTPClient.Download(psFileName, RestorePath & "\" & psFileName, True)
 
             Catch exWebExcept As WebException
-                'Do Nothing
+                mDownloadError = exWebExcept
             End Try
         End Sub
 
@@ -97,6 +101,7 @@ Namespace Model.Domain
             ' Reset on every call, so SQLRestore sees only entries from the last archive unzipped.
             zipList = New List(Of String)
             Dim thisZip As New ZipFile(ZipName)
+            thisZip.Password = ZipPassword
             For Each entry As ZipEntry In thisZip.Entries
                 Try
                     If Not IsInsideRestorePath(RestorePath & "\" & entry.FileName) Then Continue For
