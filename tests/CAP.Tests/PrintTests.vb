@@ -169,7 +169,9 @@ Public Class PrintTests
     <Fact>
     Public Sub OposPrinterJournalsTheReceiptACopyAndAGiftReceipt()
         UsePrinter("PRReceipt", "OPOS")
+        CAP.Configuration.Common.Instance().Email = "shop@example.com"
         Dim saved As Sale = Sale.Load(SaveTwoItemSale())
+        CAP.Configuration.Common.Instance().Email = Nothing
         PrinterContainer.Instance().Printer(0).PrintSaleOnAccountCopy(saved, True)
         Assert.True(PrinterFunctions.PrintGiftRec(saved))
 
@@ -178,6 +180,7 @@ Public Class PrintTests
         Dim receipt As String = jobs(0)
         Assert.Contains("Test Store", receipt)
         Assert.Contains("Springfield IL 62701", receipt)
+        Assert.Contains("shop@example.com", receipt)
         Assert.Matches("1\s+7701\.1\s+@\$12\.50\s+\$12\.50", receipt)
         Assert.Contains("Blue teapot", receipt)
         Assert.Contains("Green mug", receipt)
@@ -258,6 +261,7 @@ Public Class PrintTests
             Dim jobs As List(Of String) = JournalJobs()
             Assert.Equal(3, jobs.Count)
             Assert.Matches(" 10(\.0+)?% ", jobs(0))
+            Assert.Matches("Discount price at\s*\$11\.25", jobs(0))
         Finally
             setting.SetValue(store, shipped)
             message.SetValue(printer, style)

@@ -757,7 +757,7 @@ Public Class OposPrinter
             End If
             If CAP.Configuration.StationSettings.getInstance().Printer.PrintCompanyEmail() = True Then
 
-                printLn = printLn + Normal + Center + Trim(Configuration.Common.Instance().WebSite)
+                printLn = printLn + Normal + Center + Trim(Configuration.Common.Instance().Email) + vbCrLf
             End If
             If CAP.Configuration.StationSettings.getInstance().Printer.PrintCompanyWebSite() Then
                 printLn = printLn + Normal + Center + Trim(Configuration.Common.Instance().WebSite)
@@ -849,9 +849,9 @@ Public Class OposPrinter
         Dim lineData As String = ""
         For Each pLineItem As LineItem In pSale.getModelLineItems
 
-            ' When the sale price is not above list price, one line prints at list price.
-            ' Otherwise a second line shows the sale price after the "List" line.
-            If (pLineItem.ListPrice < pLineItem.SalePrice) = False Then
+            ' When the sale price is the list price, one line prints at that price. Otherwise a
+            ' second line shows the sale price after the "List" line.
+            If (pLineItem.ListPrice <> pLineItem.SalePrice) = False Then
                 lineData = Left + Normal + ColumnPad(6, pLineItem.Qty, True) + "    "
 
                 If CAP.Configuration.StationSettings.getInstance.Printer.PrintSLorItemID = True Then
