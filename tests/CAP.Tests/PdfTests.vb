@@ -51,6 +51,28 @@ Public Class PdfTests
     End Sub
 
     <Fact>
+    Public Sub AnInvoiceDrawsOnlyTheChosenSavingsLine()
+        TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, TaxCode, DeptCode) VALUES ('    PDS', 'PDS', 'Green widget', 20, 'A', 'PD1.000.001')")
+        Dim printer = CAP.Configuration.StationSettings.getInstance().Printer
+        Dim message As Reflection.FieldInfo = printer.GetType().GetField("pDiscountMessage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim style As Object = message.GetValue(printer)
+        message.SetValue(printer, "2"c)
+        Try
+            Sale.AddItem("PDS")
+            Sale.CurrentSale.HoldReference = "PDQ9"
+            Sale.DiscountSaleByPercent(10)
+            PDFCreator.CreateInvoicePDF("PDSAVED")
+        Finally
+            message.SetValue(printer, style)
+        End Try
+        Dim invoice As String = PdfText(PDFCreator.Filename)
+        Sale.Cancel()
+
+        Assert.Matches("You saved 10(\.0+)?%", invoice)
+        Assert.DoesNotContain("You saved $", invoice)
+    End Sub
+
+    <Fact>
     Public Sub AnInvoiceTooLongForOnePageKeepsEveryLineOnInvoicePages()
         TestEnvironment.Execute("INSERT INTO Departments (DeptCode, Department, TaxCode) VALUES ('PD1.000.002', 'Pdf', 'A')")
         TestEnvironment.Execute("INSERT INTO Invt1 (SL, ItemID, Description, Price, TaxCode, DeptCode) VALUES " &

@@ -63,8 +63,8 @@ Public Class PrintTests
         Return current.Invoice
     End Function
 
-    ''' <summary>Runs a print job and returns the text of the PDF it gave.</summary>
-    Private Shared Function PrintedPdf(job As Action) As String
+    ''' <summary>Runs a print job and returns the text of the PDF it gave: laid out as printed, or raw with every string drawn.</summary>
+    Private Shared Function PrintedPdf(job As Action, Optional mode As String = "-layout") As String
         Dim before As New HashSet(Of String)(Directory.GetFiles(PdfFolder))
         job()
         Dim deadline As Date = Now.AddSeconds(60)
@@ -72,7 +72,7 @@ Public Class PrintTests
             Threading.Thread.Sleep(300)
             For Each f In Directory.GetFiles(PdfFolder, "*.pdf")
                 If Not before.Contains(f) Then
-                    Dim p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+                    Dim p As Process = Process.Start(New ProcessStartInfo("pdftotext", mode & " """ & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
                     Dim text As String = p.StandardOutput.ReadToEnd()
                     p.WaitForExit()
                     If p.ExitCode = 0 Then Return text
@@ -138,6 +138,25 @@ Public Class PrintTests
             Assert.Single(Text.RegularExpressions.Regex.Matches(receipt, "Layaway balance"))
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AWindowsQuoteDrawsOnlyTheChosenSavingsLine()
+        UsePrinter("PDF", "Win")
+        Dim printer = CAP.Configuration.StationSettings.getInstance().Printer
+        Dim message As FieldInfo = printer.GetType().GetField("pDiscountMessage", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim style As Object = message.GetValue(printer)
+        message.SetValue(printer, "2"c)
+        Try
+            TwoItemSale()
+            Sale.CurrentSale.HoldReference = "PRQ9"
+            Sale.DiscountSaleByPercent(10)
+            Dim quote As String = PrintedPdf(Sub() PrinterFunctions.PrintQuote("PRQ9"), "-raw")
+            Assert.Matches("You saved 10(\.0+)?%", quote)
+            Assert.DoesNotContain("You saved $", quote)
+        Finally
+            message.SetValue(printer, style)
         End Try
     End Sub
 

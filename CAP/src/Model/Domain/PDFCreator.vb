@@ -1148,7 +1148,6 @@ Namespace Model.Domain
                         End Select
 
                         If result Then
-                            gfx.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved & " " & currsale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance.Main.currencyCode)), oFont, XBrushes.Black, 15, posY)
                             posY += 5 + gfx.MeasureString(StyleSheet.getInstance.PrinterOutput.YouSaved, oFont).Height
                         End If
                     End If

@@ -256,7 +256,7 @@ Namespace Model.Domain
                     End If
 
                     If nCol(1) < e.Graphics.MeasureString(item.Invoice, oFont).Width Then
-                        Temp = CInt(e.Graphics.MeasureString(item.Description, oFont).Width)
+                        Temp = CInt(e.Graphics.MeasureString(item.Invoice, oFont).Width)
                         nCol(1) = Temp + 10
                     End If
 
@@ -2259,7 +2259,6 @@ Exit_If:
                                     iDisc = False
                             End Select
                             If iDisc Then
-                                e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved + " " + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 yLine = CInt(yLine + (5 + e.Graphics.MeasureString(StyleSheet.getInstance.PrinterOutput.YouSaved, oFont).Height))
                             End If
                         End If
@@ -2971,7 +2970,6 @@ Exit_If:
                                     iDisc = False
                             End Select
                             If iDisc Then
-                                e.Graphics.DrawString(StyleSheet.getInstance.PrinterOutput.YouSaved + " " + oSale.Discount.ToString("C", System.Globalization.CultureInfo.CreateSpecificCulture(StyleSheet.getInstance().Main.currencyCode)), oFont, Brushes.Black, 5, yLine)
                                 yLine = CInt(yLine + (5 + e.Graphics.MeasureString(StyleSheet.getInstance.PrinterOutput.YouSaved, oFont).Height))
                             End If
                         End If
