@@ -74,14 +74,19 @@ Public Class SaleTests
         Dim s = RingUpAndSave()
         Dim stockA = SellData.Stock(81001), stockB = SellData.Stock(81002)
         Dim items = DBInventory.LoadList(New List(Of DBCondition)).Count
+        ' Voided by another salesperson: the lines keep the one who sold them.
+        Call New DBSalesCode With {.SalesCode = "92", .Store = 1, .ShortCut = "VB", .Password = "pw", .Permission = New String("Y"c, 200)}.Save()
+        SalesCode.LoginUser("92", "pw")
         Sale.MakeCurrent(Sale.Load(s.Invoice))
         Sale.CurrentSale.VoidSale(Nothing, Nothing, False)
         Sale.ResetSale()
+        SalesCode.LoginUser("01", "1234")
 
         Assert.Equal("V"c, DBSale.LoadByInvoice(s.Invoice).Status)
         Dim lines = DBSaleLine.LoadByID(s.SalesID)
         Assert.Equal(3, lines.Count)
         Assert.All(lines, Sub(l) Assert.Equal("V", Trim(l.Status)))
+        Assert.All(lines, Sub(l) Assert.Equal("01", Trim(l.SCode)))
         Assert.Equal(stockA + 2, SellData.Stock(81001))
         Assert.Equal(stockB + 1, SellData.Stock(81002))
         Assert.Equal(items, DBInventory.LoadList(New List(Of DBCondition)).Count)

@@ -642,8 +642,8 @@ Public Class LineItem
         End If
         With mLine
             .SalesID = piSalesID
-            ' The saved sales code is always the logged-in user's, not SellingSalesCode.
-            .SCode = SalesCode.CurrentUser.bs
+            ' Lines made without a salesperson (received on account, paid out) take the logged-in user's code.
+            .SCode = If(SellingSalesCode, SalesCode.CurrentUser).bs
             .InvUID = InventoryUID
             .Dept = DepartmentCode
             .Shipped = Shipped
