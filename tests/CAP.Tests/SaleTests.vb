@@ -75,7 +75,7 @@ Public Class SaleTests
         Dim stockA = SellData.Stock(81001), stockB = SellData.Stock(81002)
         Dim items = DBInventory.LoadList(New List(Of DBCondition)).Count
         ' Voided by another salesperson: the lines keep the one who sold them.
-        Call New DBSalesCode With {.SalesCode = "92", .Store = 1, .ShortCut = "VB", .Password = "pw", .Permission = New String("Y"c, 200)}.Save()
+        SalesCodeTests.Salesperson("92", "VB", "pw")
         SalesCode.LoginUser("92", "pw")
         Sale.MakeCurrent(Sale.Load(s.Invoice))
         Sale.CurrentSale.VoidSale(Nothing, Nothing, False)

@@ -16,7 +16,7 @@ Public Class SalesCodeTests
     End Sub
 
     ' A salesperson as CAP stores one; only the character ChrW(2) grants the permission at its position.
-    Private Shared Sub Salesperson(code As String, shortCut As String, password As String, ParamArray granted As P())
+    Friend Shared Sub Salesperson(code As String, shortCut As String, password As String, ParamArray granted As P())
         Dim perms As Char() = New String("N"c, 200).ToCharArray()
         For Each g In granted
             perms(g) = ChrW(2)
