@@ -71,6 +71,7 @@ Public Class SaleTests
 
     <Fact>
     Public Sub VoidingASavedSaleMarksItAndItsLinesAndPutsStockBack()
+        SalesCode.LoginUser("01", "1234")
         Dim s = RingUpAndSave()
         Dim stockA = SellData.Stock(81001), stockB = SellData.Stock(81002)
         Dim items = DBInventory.LoadList(New List(Of DBCondition)).Count
