@@ -1197,19 +1197,15 @@ printSale:
                 End If
 
                 filex.WriteLine("Sale Complete")
-                filex.Close()
-                ' Deleting the log marks the save as finished for UndoFailedSave. The saved sale
-                ' becomes PreviousSale, and a fresh sale becomes current.
-                If File.Exists(filePath) Then File.Delete(filePath)
+                ' The saved sale becomes PreviousSale, and a fresh sale becomes current.
                 mPreviousSale = Me
                 mSale = New Sale
-            Else
-                filex.Close()
-                File.Delete(filePath)
             End If
         Finally
             filex.Close()
         End Try
+        ' Deleting the log marks the save as finished for UndoFailedSave.
+        If File.Exists(filePath) Then File.Delete(filePath)
 
     End Sub
     ''' <summary>
